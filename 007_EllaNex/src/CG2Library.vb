@@ -149,7 +149,7 @@ Public Class CG2Library
     'this well call the code to check if the window event log source is there for our app and create it if its not
     Private Sub CheckForG2EventSource()
         Try
-            If System.Diagnostics.EventLog.SourceExists("MCMG2") = False Then
+            If System.Diagnostics.EventLog.SourceExists("MCM") = False Then
                 System.Diagnostics.EventLog.CreateEventSource("MCM", "MCMG2")
             End If
         Catch ex As Exception

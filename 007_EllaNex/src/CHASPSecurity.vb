@@ -11,6 +11,15 @@ Imports System.Text
 ''' </summary>
 Public Class CHASPSecurity
     ''' <summary>
+    ''' The key type, read from the fourth digit of HASP address 5.
+    ''' </summary>
+    Public Enum PELTETIXSetting
+        Mdice
+        PostalConsultant
+        Mdig2
+        PostalManager
+    End Enum
+    ''' <summary>
     ''' Every call that takes passwords overwrites these two fields with the caller's values
     ''' before it reaches the dongle, so they hold only the most recent caller's passwords.
     ''' </summary>

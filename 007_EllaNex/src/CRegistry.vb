@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 <ComClass(CRegistry.ClassId, CRegistry.InterfaceId, CRegistry.EventsId)> _
-<Guid(CRegistry.ClassId)> _
 Public Class CRegistry
 
 #Region "COM GUIDs"

@@ -180,8 +180,9 @@ Public Class CSQL
             End If
 
             strRet = strPlain.Split(New Char() {";"c})
-            ' The split fields are used by position: index 1 is the exact security marker, 2 the
-            ' user, 3 the catalog and 4 the data source. Fewer than five fields throws
+            ' The split fields are used by position: index 1 is the exact security marker. With
+            ' SSPI, 3 is the catalog and 4 the data source; otherwise 2 is the user, 3 the
+            ' password, 4 the catalog and 5 the data source. Fewer fields throw
             ' IndexOutOfRangeException. For ";Integrated Security=SSPI;x;Initial Catalog=Ship;Data
             ' Source=SRV" the catalog becomes "Ship" and the source "SRV".
             If strRet(1) = "Integrated Security=SSPI" Then
@@ -191,8 +192,8 @@ Public Class CSQL
                 _catalog = strRet(3).Replace("Initial Catalog=", Nothing)
             Else
                 _integratedSecurity = False
-                _dataSource = strRet(4).Replace("Data Source=", Nothing)
-                _catalog = strRet(3).Replace("Initial Catalog=", Nothing)
+                _dataSource = strRet(5).Replace("Data Source=", Nothing)
+                _catalog = strRet(4).Replace("Initial Catalog=", Nothing)
                 _user = strRet(2).Replace("User ID=", Nothing)
                 _password = strRet(3).Replace("Password=", Nothing)
             End If
