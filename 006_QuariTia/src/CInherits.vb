@@ -63,6 +63,7 @@ Public MustInherit Class CInherits
         DBInsert = 2
         DBUpdate = 3
         DBScript = 4
+        DBDelete = 5
     End Enum
 
     ''' <summary>
@@ -73,6 +74,16 @@ Public MustInherit Class CInherits
         OleDB = 1
         Odbc = 2
         SQLClient = 3
+        Oracle = 4
+    End Enum
+
+    ''' <summary>
+    ''' The batch import events (6, 7 and 8) that pull rows by a date, date-time or number interval.
+    ''' </summary>
+    Public Enum DatabaseEventInterval
+        [Date] = 6
+        DateTime = 7
+        Number = 8
     End Enum
 
     Public Property Connection_ID() As Long

@@ -12,59 +12,6 @@ Partial Public Class CProfile
 #Region " Public Properties "
 
 
-    Public ReadOnly Property DI_Assigned_Actions_T() As DataTable
-        Get
-            Return (_dataCache.DI_Assigned_Actions_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Query_T() As DataTable
-        Get
-            Return (_dataCache.DI_Query_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Primary_Key_T() As DataTable
-        Get
-            Return (_dataCache.DI_Primary_Key_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Assigned_Actions_Scripts_T() As DataTable
-        Get
-            Return (_dataCache.DI_Assigned_Actions_Scripts_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Relationships_T() As DataTable
-        Get
-            Return (_dataCache.DI_Relationships_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Fields_Mapped_T() As DataTable
-        Get
-            Return (_dataCache.DI_Fields_Mapped_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Column_Scripts_T() As DataTable
-        Get
-            Return (_dataCache.DI_Column_Scripts_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Fixed_Value_T() As DataTable
-        Get
-            Return (_dataCache.DI_Fixed_Value_T)
-        End Get
-    End Property
-
-    Public ReadOnly Property DI_Column_Translations_T() As DataTable
-        Get
-            Return (_dataCache.DI_Column_Translations_T)
-        End Get
-    End Property
 
 #End Region
 
