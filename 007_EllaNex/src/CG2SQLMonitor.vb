@@ -175,6 +175,7 @@ Public Class CG2SQLMonitor
             objError = Nothing
             mblnConnected = False
         End Try
+        Return mblnConnected
     End Function
 
     'THIS IS WHERE THE REAL MONITOR <THREADED> CAN EXECUTE

@@ -14,6 +14,7 @@ Partial Public Class CG2Transaction
                Not _connection.State = ConnectionState.Closed Then
 
             Else
+                BuildConnectionString()
                 OpenConnection()
             End If
             _transaction = _connection.BeginTransaction()

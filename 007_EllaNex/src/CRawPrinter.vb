@@ -155,9 +155,9 @@ Public Class CRawPrinter
             ' are allocated, including the terminating null, and three are sent.
             dwCount = szString.Length()
             pBytes = Marshal.StringToCoTaskMemAnsi(szString)
-            SendBytesToPrinter(szPrinterName, pBytes, dwCount)
+            Dim bSuccess As Boolean = SendBytesToPrinter(szPrinterName, pBytes, dwCount)
             Marshal.FreeCoTaskMem(pBytes)
-            Return True
+            Return bSuccess
         Catch ex As Exception
             Throw
         End Try
