@@ -457,22 +457,11 @@ Partial Public Class CCarrier
 	End Function
 
 	Public Function GetZone(ByVal classID As Integer, ByVal fromZIP As String, ByVal toZIP As String) As Integer
-		Dim business As EllaNex.CCarrier = Nothing
 		Dim zone As Integer = 0
 
 		Try
-			business = New EllaNex.CCarrier()
-
-			With business
-				.IntegratedSecurity = _localData.IntegratedSecurity
-				.DataSource = _localData.DataSource
-				.InitialCatalog = _localData.InitialCatalog
-				.UserID = _localData.UserID
-				.Password = _localData.Password
-
-				' The other library takes its arguments in the order from, to, class.
-				zone = .GetZone(fromZIP, toZIP, classID)
-			End With
+			' The carrier follows from the class ID; the zone is read from Zip_To_Zone_T.
+			zone = GetZone(GetCarrierNumber(classID), classID, fromZIP, toZIP)
 
 			If zone > 0 Then
 				log.Warn("Successfully retrieved Zone: " & zone.ToString())
@@ -484,8 +473,6 @@ Partial Public Class CCarrier
 		Catch ex As Exception
 			log.Error("CCarrier.GetZone", ex)
 			Throw
-		Finally
-			business = Nothing
 		End Try
 	End Function
 

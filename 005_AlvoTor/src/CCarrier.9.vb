@@ -13,6 +13,27 @@ Partial Public Class CCarrier
         UPS = 2
         FedEx = 3
         DHL = 4
+        'Class IDs
+        UPS_2nd_Day_Air = 3
+        UPS_3_Day_Select = 11
+        UPS_Standard = 4
+        UPS_Express_to_Canada = 5
+        UPS_Express = 7
+        UPS_Worldwide_Expedited = 18
+        UPS_Worldwide_Expedited_to_Canada = 19
+        UPS_Worldwide_Express = 21
+        UPS_Worldwide_Express_Plus = 22
+        UPS_Worldwide_Express_to_Canada = 23
+        fedex_international_economy_freight_IN = 3010
+        fedex_international_priority_express_IN = 3011
+        fedex_international_economy_IN = 3012
+        fedex_smartpost_first = 3030
+        dhl_global_express_document_IN = 8000
+        dhl_global_express_domestic_IN = 8001
+        dhl_global_express_document_DOM = 9002
+        dhl_express_domestic_IN = 9003
+        dhl_global_mail_priority_DOM = 9004
+        dhl_global_express_NONdocument_DOM = 9005
     End Enum
 
     Public Enum ShipmentType

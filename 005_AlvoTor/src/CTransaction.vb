@@ -121,7 +121,7 @@ Public Class CTransaction
 
         ' A file is required only when both conditions hold. A directory of spaces passes this
         ' check, but WriteRTSTransXML then writes nothing and still returns True.
-        Return _flagsPending And _xmlTransDir <> String.Empty
+        Return Flags_Pending And _xmlTransDir <> String.Empty
 
     End Function
 
