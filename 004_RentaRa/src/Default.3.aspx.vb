@@ -161,7 +161,7 @@ Partial Public Class _Default
             ddlAcct3MatchBy.SelectedIndex = 1
 
             ' Set searchby dropdownlists from cookie if possible
-            GetSearchCookieValue(SearchType.Address, ddlAddressSearchBy, ddlAddressMatchBy)
+            GetSearchCookieValue(SearchType.ShipToAddress, ddlAddressSearchBy, ddlAddressMatchBy)
             ' Runs after the defaults above so a value stored in the cookie overrides them.
             GetSearchCookieValue(SearchType.Account1, ddlAcct1SearchBy, ddlAcct1MatchBy)
             GetSearchCookieValue(SearchType.Account2, ddlAcct2SearchBy, ddlAcct2MatchBy)
@@ -217,7 +217,7 @@ Partial Public Class _Default
             ddlAddBookMatchBy.SelectedIndex = 1
             ' Must follow the SelectedIndex default just above so the cookie value, if present,
             ' takes precedence.
-            GetSearchCookieValue(SearchType.ShipTo, ddlAddBookSearchBy, ddlAddBookMatchBy)
+            GetSearchCookieValue(SearchType.AddressBook, ddlAddBookSearchBy, ddlAddBookMatchBy)
 
             ' Initialize the Inquiry page
             ResetInquiryPage()

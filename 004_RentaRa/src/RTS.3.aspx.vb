@@ -147,7 +147,7 @@ Partial Public Class _Default
     Private Sub ProcessFindAddress()
         'Searches for Address record(s) in Address Book and displays the search result(s) 
         Try
-            SetSearchCookieValue(SearchType.Address, ddlAddressSearchBy, ddlAddressMatchBy)
+            SetSearchCookieValue(SearchType.ShipToAddress, ddlAddressSearchBy, ddlAddressMatchBy)
 
             If txtFindAddress.Text.Trim() = String.Empty Then
                 log.Debug("Address search criteria not entered")

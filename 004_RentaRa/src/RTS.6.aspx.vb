@@ -12,7 +12,7 @@ Partial Public Class _Default
 		Dim controlID As String = "divAddBookSearchResults"
 
            Try
-               SetSearchCookieValue(SearchType.AddBook, ddlAddBookSearchBy, ddlAddBookMatchBy)
+               SetSearchCookieValue(SearchType.AddressBook, ddlAddBookSearchBy, ddlAddBookMatchBy)
 
 			' Blank or whitespace-only criteria stop the search before any binding. Exit Sub
 			' still runs the Finally block.

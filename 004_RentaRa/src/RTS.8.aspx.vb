@@ -33,6 +33,15 @@ Partial Public Class _Default
     End Enum
 
     ''' <summary>
+    ''' What the address-validation popup hands back in the hidden fields: the address was
+    ''' validated (Processed) or the user acknowledged an invalid one (Ack).
+    ''' </summary>
+    Private Enum AddShipToCommands
+        Processed = ValidationStatus.Validated
+        Ack = ValidationStatus.Override
+    End Enum
+
+    ''' <summary>
     ''' Each value maps to a cookie name in GetSearchCookieName.
     ''' </summary>
     Private Enum SearchType

@@ -337,7 +337,7 @@ Partial Public Class _Default
                             .PackageType = CCarrier.ShipmentType.Package
                         Else
                             'Letter
-                            .PackageType = CCarrier.ShipmentType.Letter
+                            .PackageType = CCarrier.ShipmentType.CarrierEnvelope
                         End If
 
                         .ShipDate = txtShipDate.Text

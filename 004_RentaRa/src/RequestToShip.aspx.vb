@@ -201,7 +201,7 @@ Partial Public Class _Default
             trackNum = String.Empty
             ' A lookup is made only for USPS with certified mail checked and a form number already
             ' generated; otherwise the result is an empty number and False.
-            If ddlCarriers.SelectedValue = CARRIERID.USPS And chkCertMail.Checked And hdnCertFormNo.Value.Length > 0 Then
+            If ddlCarriers.SelectedValue = CCarrier.Carrier.USPS And chkCertMail.Checked And hdnCertFormNo.Value.Length > 0 Then
                 uriString = Session("Config").USPSCertifiedFormsURL()
                 'So we don't break any previous fully qualified url settings
                 If (Not uriString.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase)) Then

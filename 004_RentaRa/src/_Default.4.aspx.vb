@@ -34,7 +34,7 @@ Partial Public Class _Default
                 ' Satori shows the warning only when the system is set to CASS. Non-Satori shows
                 ' it for Accumail or ICS. Any other tool leaves the panel as the previous request
                 ' left it.
-                If av.SystemConfiguredAVType = CAddressValidation.AVType.CASS Then
+                If av.SystemConfiguredAVType = CAddressValidation.AVType.SQLWithRemote Then
                     'Display for CASS databases and system set to CASS
                     SetAVExpirationText("Satori", av.AVExpirationDays)
                 Else
@@ -42,11 +42,11 @@ Partial Public Class _Default
                     lblAccumailExpiration.Text = String.Empty
                 End If
             Else
-                If av.AddressValidated = False Or av.SystemConfiguredAVTool = CAddressValidation.AVTool.CCS Then
+                If av.AddressValidated = False Or av.SystemConfiguredAVTool = CAddressValidation.AVTool.StreetRite Then
                     'Do not display for CCS databases or unvalidated addresses
                     pnlAccumailExpiration.Visible = False
                     lblAccumailExpiration.Text = String.Empty
-                ElseIf av.SystemConfiguredAVTool = CAddressValidation.AVTool.Accumail Or av.SystemConfiguredAVTool = CAddressValidation.AVTool.ICS Then
+                ElseIf av.SystemConfiguredAVTool = CAddressValidation.AVTool.AccumailGold Or av.SystemConfiguredAVTool = CAddressValidation.AVTool.DPVwithRDI Then
                     'Display for Accumail or ICS databases and system set to Accumail or ICS
                     SetAVExpirationText("Accumail Gold", av.AVExpirationDays)
                 End If
@@ -69,7 +69,7 @@ Partial Public Class _Default
                         End If
                     Next
                 End If
-                If av.SystemConfiguredAVTool = CAddressValidation.AVTool.ICS Then
+                If av.SystemConfiguredAVTool = CAddressValidation.AVTool.DPVwithRDI Then
                     ' The DPV message is shown with correction codes only for ICS.
                     If av.AVDPVCodeMessage.Trim <> String.Empty Then
                         ltlResults.Text &= av.AVDPVCodeMessage.Trim
@@ -341,7 +341,7 @@ Partial Public Class _Default
                     End Select
                 End If
 
-                If .SystemConfiguredAVTool = CAddressValidation.AVTool.CCS Then
+                If .SystemConfiguredAVTool = CAddressValidation.AVTool.StreetRite Then
                     Dim displayPopup As Boolean = False
                     If (String.Compare(.InCompanyName, .OutCompanyName, True) <> 0) Then
                         displayPopup = True
@@ -362,7 +362,7 @@ Partial Public Class _Default
                     If displayPopup Then
                         Return True
                     End If
-                ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.ICS Then
+                ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.DPVwithRDI Then
                     ' With no correction codes, the DPV letter decides: D hides the popup, N shows
                     ' it as a DPV error, and anything else falls back to comparing Address1.
                     If .AVCorrectionCodes.Length = 0 Then
@@ -402,7 +402,7 @@ Partial Public Class _Default
                     Else
                         Return True
                     End If
-                ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.Accumail Then
+                ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.AccumailGold Then
                     If .AVCorrectionCodes.Length > 0 Then
                         If .AVCorrectionCodes.Length = 1 And .AVCorrectionCodes(0) = "T" Then
                             Return False
@@ -501,7 +501,7 @@ Partial Public Class _Default
                             declineRDI = True
                         End If
                     ' Without an RDI prompt, only ICS overwrites the residential checkbox.
-                    ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.ICS Then
+                    ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.DPVwithRDI Then
                         chkAddBookRes.Checked = .OutResidentialFlag
                     End If
                     txtAddBookName.Text = .OutCompanyName
@@ -521,7 +521,7 @@ Partial Public Class _Default
                             log.Debug("User declined RDI response")
                             declineRDI = True
                         End If
-                    ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.ICS Then
+                    ElseIf .SystemConfiguredAVTool = CAddressValidation.AVTool.DPVwithRDI Then
                         chkNewShipToRes.Checked = .OutResidentialFlag
                     End If
                     txtNewShipToName.Text = .OutCompanyName

@@ -1,0 +1,1 @@
+<%@ Application Inherits="RentaRa.Global_asax" Language="VB" %>

@@ -1,0 +1,2 @@
+<%@ Page Language="VB" Inherits="RentaRa.ImageGenerator" %>
+
