@@ -1,5 +1,5 @@
 -- Billing, notification and validation settings of a ship-to, one row per Address_Book_T row (sp_Update_Address).
--- The four XML documents are kept as sent; the attention and e-mail tables are filled from them by the address book jobs.
+-- The four XML documents are kept as sent; sp_Update_Address also fills the attention and e-mail tables from them.
 CREATE TABLE Address_Book_Misc_T (
     Ship_To_ID INT PRIMARY KEY,
     DHLBSTPaymentType_SI SMALLINT,

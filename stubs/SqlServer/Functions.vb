@@ -1,10 +1,12 @@
-' SQL Server stand-in: the T-SQL functions that the product's SQL calls, as SQLite functions.
+' SQL Server stand-in: the T-SQL functions that the product's SQL calls, as SQLite functions, and
+' XML_ROWS(doc), which stands in for OPENXML in procedures: the child elements of the document's
+' root as a JSON array of objects (element name: text), for SQLite's json_each and json_extract.
 Imports Mono.Data.Sqlite
 
 Friend Module Functions
     Public Sub Register()
         For Each t As Type In {GetType(LenFunction), GetType(GetDateFunction), GetType(LeftFunction),
-                               GetType(RightFunction), GetType(CharIndexFunction), GetType(YearFunction), GetType(MonthFunction), GetType(DayFunction)}
+                               GetType(RightFunction), GetType(CharIndexFunction), GetType(YearFunction), GetType(MonthFunction), GetType(DayFunction), GetType(XmlRowsFunction)}
             SqliteFunction.RegisterFunction(t)
         Next
     End Sub
@@ -87,6 +89,42 @@ Friend Module Functions
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object
             Return DatePart(args(0), Function(d) d.Day)
+        End Function
+    End Class
+
+    <SqliteFunction(Name:="XML_ROWS", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Private Class XmlRowsFunction
+        Inherits SqliteFunction
+        Public Overrides Function Invoke(ByVal args() As Object) As Object
+            Dim sb As New StringBuilder("[")
+            If Not IsNull(args(0)) AndAlso args(0).ToString().Trim() <> "" Then
+                Dim doc As New Xml.XmlDocument()
+                doc.LoadXml(args(0).ToString())
+                For Each row As Xml.XmlNode In doc.DocumentElement.ChildNodes
+                    If row.NodeType <> Xml.XmlNodeType.Element Then Continue For
+                    If sb.Length > 1 Then sb.Append(",")
+                    Dim fields As New List(Of String)
+                    For Each field As Xml.XmlNode In row.ChildNodes
+                        If field.NodeType = Xml.XmlNodeType.Element Then fields.Add(Json(field.Name) & ":" & Json(field.InnerText))
+                    Next
+                    sb.Append("{").Append(String.Join(",", fields)).Append("}")
+                Next
+            End If
+            Return sb.Append("]").ToString()
+        End Function
+
+        Private Shared Function Json(ByVal s As String) As String
+            Dim sb As New StringBuilder("""")
+            For Each c As Char In s
+                If c = """"c OrElse c = "\"c Then
+                    sb.Append("\"c).Append(c)
+                ElseIf AscW(c) < 32 Then
+                    sb.Append("\u").Append(AscW(c).ToString("x4"))
+                Else
+                    sb.Append(c)
+                End If
+            Next
+            Return sb.Append("""").ToString()
         End Function
     End Class
 End Module

@@ -1,8 +1,10 @@
 ' SQL Server stand-in: rewrites the T-SQL that the product sends and SQLite does not take: table
 ' hints WITH (NOLOCK) / WITH (READPAST), TOP n, @@IDENTITY and SCOPE_IDENTITY(), CONVERT(type, x),
-' the dbo. schema prefix, ISNULL(a, b) (a keyword in SQLite) as IFNULL(a, b). The other T-SQL
+' the dbo. schema prefix, ISNULL(a, b) (a keyword in SQLite) as IFNULL(a, b), and 'M/d/yyyy ...' date
+' literals in comparisons as the stored 'yyyy-MM-dd HH:mm:ss.fff' text. The other T-SQL
 ' functions (LEN, GETDATE ...) are SQLite functions (Functions.vb) and need no rewriting.
 Friend Module Rewriter
+    Private ReadOnly DateLiteral As New RegularExpressions.Regex("^'\d{1,2}/\d{1,2}/\d{4}( \d{1,2}:\d{2}(:\d{2}(\.\d{1,3})?)?)?'$")
     Private ReadOnly Hints As String() = {"NOLOCK", "READPAST", "ROWLOCK", "UPDLOCK", "HOLDLOCK", "NOWAIT", "TABLOCK", "TABLOCKX", "XLOCK", "PAGLOCK", "READUNCOMMITTED", "READCOMMITTED"}
 
     Public Function Rewrite(ByVal source As List(Of Token)) As List(Of Token)
@@ -22,6 +24,9 @@ Friend Module Rewriter
             ElseIf t.Is("@@ROWCOUNT") Then
                 r(i) = New Token("changes", "w"c)
                 r.InsertRange(i + 1, {New Token("(", "p"c), New Token(")", "p"c)})
+            ElseIf t.Kind = "s"c AndAlso i > 0 AndAlso r(i - 1).Is("=", "<>", "!=", "<", ">", "<=", ">=", "BETWEEN", "AND") AndAlso DateLiteral.IsMatch(t.Text) Then
+                ' 'M/d/yyyy [H:mm[:ss]]' compared with a date column: the stored 'yyyy-MM-dd HH:mm:ss.fff' form
+                r(i) = New Token("'" & Date.Parse(t.Text.Trim("'"c), Globalization.CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss.fff") & "'", "s"c)
             ElseIf t.Is("ISNULL") AndAlso At(r, i + 1).Is("(") Then
                 r(i) = New Token("IFNULL", "w"c)
             ElseIf t.Is("SCOPE_IDENTITY") Then
