@@ -12,6 +12,14 @@ Public Class PageTests
     End Sub
 
     <Fact>
+    Public Sub LoginRefusesWithoutWebViewLicence()
+        Dim page As String = New Browser(_site.Url).Get("Login.aspx")
+        Assert.Contains("EMS WebView has NOT been enabled on this EMS System", page)
+        Assert.Matches("<input type=""text"" name=""txtUserName"" disabled=""disabled""", page)
+        Assert.Matches("name=""btnLogin""[^>]*disabled=""disabled""", page)
+    End Sub
+
+    <Fact>
     Public Sub PagesBehindTheLoginRedirectToIt()
         Dim b As New Browser(_site.Url)
         b.Get("Default.aspx")
