@@ -1894,7 +1894,7 @@ Public Class CMDI
                                     Try
                                         If areThereTranslations Then
                                             'Run column translation on value 
-                                            newRow.Item(CleanG2ColumnName(mRow("FM_From_Field_VC").ToString())) = ProcessColumnTranslations(columnTranslations, defaultValues, mRow("FM_From_Field_VC"), ExecuteColumnScript(columnsMapped, mRow("FM_From_Field_VC"), row(z)).ToString().Trim).Trim()
+                                            newRow.Item(CleanG2ColumnName(mRow("FM_From_Field_VC").ToString())) = ProcessColumnTranslations(columnTranslations, defaultValues, mRow("FM_From_Field_VC"), ExecuteColumnScript(columnsMapped, mRow("FM_To_Field_VC"), row(z)).ToString().Trim).Trim()
                                         Else
                                             'Run column script on value and add to return column
                                             newRow.Item(CleanG2ColumnName(mRow("FM_From_Field_VC").ToString())) = ExecuteColumnScript(columnsMapped, _colArrayList(z)(1), row(z)).ToString().Trim()

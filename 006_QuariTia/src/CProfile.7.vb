@@ -38,7 +38,7 @@ Partial Public Class CProfile
             cmd = New SqlClient.SqlCommand
 
             ' setup the insert command
-            sqlStatement = "INSERT INTO DI_Primary_Key_T (AA_ID,DI_Option_IN)" & _
+            sqlStatement = "INSERT INTO DI_Batch_Import_Option_T (AA_ID,BI_Option_IN)" & _
                             "VALUES(@id,@diOption)"
             cmd.CommandText = sqlStatement
 

@@ -1,6 +1,10 @@
 Imports log4net.Config
 
 Module MGlobal
+    ' The INI path last handed to CMDI or CProfile; the classes that open their own connection with
+    ' no path (CScripting, CTranslation, CMapping, CConnectionMgr, CExisting, CSecurity) read it too.
+    Private _connFilePath As String = ""
+
     Public Const FRIENDLY_MESSAGE As String = "An error has occurred while processing your request." & ControlChars.CrLf & _
               "Please try again or check the event viewer for additional information."
 
@@ -19,6 +23,9 @@ Module MGlobal
             'Open MCMG2.INI
             If connFilePath.Trim.Length > 0 Then
                 MCMG2IniFile = connFilePath
+                _connFilePath = connFilePath
+            ElseIf _connFilePath.Length > 0 Then
+                MCMG2IniFile = _connFilePath
             End If
 
             MCMG2FileStream = IO.File.OpenRead(MCMG2IniFile)

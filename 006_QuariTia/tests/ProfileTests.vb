@@ -1,0 +1,162 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Xunit
+
+''' <summary>The profile designer's back end (CProfile) on the MCMG2 database.</summary>
+Public Class CProfileTests
+    Inherits EdbiScratch
+
+    Public Sub New(ByVal db As DatabasesFixture)
+        MyBase.New(db)
+    End Sub
+
+    Private Shared Sub Map(ByVal p As CProfile, ByVal g2Field As String, ByVal column As String)
+        p.Fields_FromTable = "Accounts" : p.Fields_FromField = g2Field : p.Fields_FromType = "String"
+        p.Fields_ToTable = "accounts" : p.Fields_ToField = column : p.Fields_ToType = "VARCHAR"
+        p.InsertMappedField()
+    End Sub
+
+    <Fact>
+    Public Sub CreateGenerateCopyExportAndDeleteProfile()
+        Dim p As New CProfile(IniPath)
+        p.BeginTransaction()
+        p.Profile_Name = "Accounts by status" : p.Profile_Description = "designer test" : p.Event_ID = 4
+        p.InsertProfile()
+        Dim sourceID As Long = p.Profile_ID
+        p.Action_ID = CInherits.ActionType.DBSelect : p.Connection_ID = 1
+        p.InsertAction()
+        p.Primary_Table_Name = "accounts" : p.Primary_Column_Name = "acct_no" : p.Primary_Column_Type = "VARCHAR"
+        p.UpdateKey_TableName = "" : p.UpdateKey_ColumnName = "" : p.UpdateKey_ColumnType = ""
+        p.InsertPrimaryKey()
+        p.Batch_Import_Option = 1
+        p.InsertBatchImportOption()
+        Map(p, "Account Number", "acct_no")
+        Map(p, "Account Status", "acct_status")
+        p.CT_G2Value = "Active" : p.CT_G2DisplayValue = "Active" : p.CT_ServerValue = "A"
+        p.InsertColumnTranslation()
+        p.CommitTransaction()
+
+        Assert.True(p.LoadEventProfileObject(CInt(sourceID)))
+        Assert.True(p.GenerateSQLStatement())
+        Assert.Equal("SELECT ""accounts"".""acct_no"",""accounts"".""acct_status"" FROM ""accounts"" WHERE @FindWhat @Matches @Key", String.Join(" ", p.Select_Query.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
+
+        ' a copy under a new name carries the action, key, batch option, mappings and translation
+        p.Profile_Name = "Accounts by status (copy)"
+        p.InsertProfile(True)
+        Dim copyID As Long = p.Profile_ID
+        p.BeginTransaction()
+        Assert.True(p.CopyExistingProfile(CInt(sourceID)))
+        p.CommitTransaction()
+        Dim copied As DataTable = Db.Mcmg2("SELECT fm.FM_To_Field_VC, k.PK_Column_Name_VC, b.BI_Option_IN, (SELECT COUNT(*) FROM DI_Column_Translations_T ct WHERE ct.FM_ID = fm.FM_ID) AS CT FROM DI_Assigned_Actions_T aa JOIN DI_Fields_Mapped_T fm ON fm.AA_ID = aa.AA_ID JOIN DI_Primary_Key_T k ON k.AA_ID = aa.AA_ID JOIN DI_Batch_Import_Option_T b ON b.AA_ID = aa.AA_ID WHERE aa.Profile_ID = " & copyID & " ORDER BY fm.FM_ID")
+        Assert.Equal({"acct_no|acct_no|1|0", "acct_status|acct_no|1|1"}, copied.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray())
+
+        Directory.CreateDirectory("Exports")
+        Assert.True(p.ExportProfileAsXML("Exports"))
+        Dim exported As New DataSet
+        exported.ReadXml("Exports/Profile_Accounts by status (copy).xml")
+        Assert.Equal("Accounts by status", exported.Tables("DI_Profiles_T").Rows(0)("Profile_Name_VC"))
+        Assert.Equal(2, exported.Tables("DI_Fields_Mapped_T").Rows.Count)
+
+        p.BeginTransaction()
+        p.DeleteProfile()
+        p.CommitTransaction()
+        Assert.Equal(0, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & copyID).Rows.Count)
+        Assert.Equal(1, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & sourceID).Rows.Count)
+    End Sub
+End Class
+
+''' <summary>Scripts compiled by CScripting against the Interfaces.dll at the engine's path.</summary>
+Public Class CScriptingTests
+    Inherits EdbiScratch
+
+    Public Sub New(ByVal db As DatabasesFixture)
+        MyBase.New(db)
+        Dim profile As New CProfile(IniPath) ' hands the connection file on to CScripting
+    End Sub
+
+    Private Shared Function Build(ByVal type As CScripting.ScriptType, ByVal main As String, Optional ByVal supporting As String = "") As String
+        Dim s As New CScripting
+        s.LoadScriptData(type)
+        Return s.BuildScript("", s.ScriptClassName & vbCrLf & s.ScriptClassImplements, s.ScriptClassPublicMethod, main, s.ScriptClassEndMethod, supporting, "End Class", s.ScriptClassStaticImports)
+    End Function
+
+    <Fact>
+    Public Sub ColumnAndActionScriptsRunThroughTheirInterfaces()
+        Dim results As CodeDom.Compiler.CompilerResults = Nothing
+        Dim column As Object = Nothing
+        Assert.True(New CScripting().CompileScript(CScripting.ScriptType.ColumnScript, Build(CScripting.ScriptType.ColumnScript, "Return Pad(value)", "Private Function Pad(ByVal v As Object) As String" & vbCrLf & "Return CStr(v).PadLeft(6, ""0""c)" & vbCrLf & "End Function"), results, column))
+        Assert.Equal("000042", DirectCast(column, Interfaces.CInterfaces.IColumn).ReturnColumnValue(42))
+
+        Dim action As Object = Nothing
+        Assert.True(New CScripting().CompileScript(CScripting.ScriptType.ActionScript, Build(CScripting.ScriptType.ActionScript, "data.Rows.RemoveAt(0)" & vbCrLf & "data.Columns.Add(""Count"", GetType(Integer), data.Rows.Count.ToString())"), results, action))
+        Dim table As New DataTable
+        table.Columns.Add("Name")
+        table.Rows.Add("first") : table.Rows.Add("second")
+        DirectCast(action, Interfaces.CInterfaces.IData).ModifyData(table)
+        Assert.Equal({"second", "1"}, table.Rows(0).ItemArray.Select(Function(v) v.ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ScriptWithErrorsIsRefused()
+        Dim results As CodeDom.Compiler.CompilerResults = Nothing
+        Dim column As Object = Nothing
+        Assert.False(New CScripting().CompileScript(CScripting.ScriptType.ColumnScript, Build(CScripting.ScriptType.ColumnScript, "Return NoSuchThing(value)"), results, column))
+        Assert.Contains(results.Errors.Cast(Of CodeDom.Compiler.CompilerError)(), Function(e) e.ErrorText.Contains("NoSuchThing"))
+        Assert.Null(column)
+    End Sub
+End Class
+
+''' <summary>CSyntax's quoting by ODBC driver, CTranslation, and CSecurity's dongle checks.</summary>
+Public Class SyntaxTranslationSecurityTests
+    Inherits EdbiScratch
+
+    Public Sub New(ByVal db As DatabasesFixture)
+        MyBase.New(db)
+        Dim profile As New CProfile(IniPath)
+    End Sub
+
+    <Fact>
+    Public Sub QuotingFollowsTheDsnDriver()
+        Dim dsn As String = "EDBIMySQL" & Guid.NewGuid().ToString("N")
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\ODBC\ODBC.INI\" & dsn)
+            key.SetValue("Driver", "/usr/lib/odbc/libmyodbc8w.so")
+        End Using
+        Try
+            Dim mySql As New CSyntax(dsn, CInherits.ConnectionType.Odbc)
+            Dim b As String = "", e As String = ""
+            mySql.GetEnclosingCharacters(b, e)
+            Assert.True(mySql.MySQLODBC)
+            Assert.Equal("`acc``ts`", mySql.FormatTableName("acc`ts", b, e))
+            ' the PostgreSQL DSN is none of the known drivers: standard double quotes, schema kept apart
+            Dim pg As New CSyntax("EDBISample", CInherits.ConnectionType.Odbc)
+            pg.GetEnclosingCharacters(b, e)
+            Assert.False(pg.MySQLODBC)
+            Assert.Equal("public.""accounts""", pg.FormatTableName("public.accounts", b, e))
+        Finally
+            Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\ODBC\ODBC.INI\" & dsn)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TranslationValuesFromBothDatabases()
+        Dim t As New CTranslation
+        Dim defaults As DataSet = t.LoadMCMColumnValues("Address_Book_T", "Ship_To_Residential_Flag_BT", True)
+        Assert.Equal({"No", "Yes"}, defaults.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("G2_Friendly_Value_VC")).ToArray())
+        Assert.Null(t.LoadMCMColumnValues("Address_Book_T", "Ship_To_Name_VC", False))
+        t.Connection_Provider_Type = CInherits.ConnectionType.Odbc
+        t.Connection_DSN_Name = "EDBISample" : t.Connection_DSN_User = "edbi" : t.Connection_DSN_Password = "edbi"
+        Dim server As DataSet = t.LoadServerColumnValues("accounts", "acct_status")
+        Assert.Equal({"A", "H"}, server.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
+        t.UpdateTranslationsTable(" Active ", "A1", " A ")
+        Assert.Equal({DBNull.Value, "A1", "Active", "A"}, t.ColumnTranslationsTable.Rows(0).ItemArray)
+    End Sub
+
+    <Fact>
+    Public Sub DongleAndLicenceChecksRefuse()
+        Dim s As New CSecurity
+        Assert.False(s.InitializeKey("PRIVARIA", 1, 2))
+        Assert.ThrowsAny(Of Exception)(Function() s.IsG2Key("PRIVARIA", 1, 2))
+        Assert.ThrowsAny(Of Exception)(Function() s.IsDBIAvailable("PRIVARIA", 1, 2))
+        Assert.False(s.IsGlobalDBIAvailable())
+    End Sub
+End Class
