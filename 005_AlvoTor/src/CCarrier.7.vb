@@ -131,7 +131,7 @@ Partial Public Class CCarrier
         ' These UPS air classes take their commit time from the air schedule, which depends on
         ' Saturday delivery.
         Case 1, 3, 11, 14, 16, 20
-          Return GetUPSAirCommitTime(classID, saturdayDelivery, False)
+          Return GetUPSAirCommitTime(classID, _residentialFlag, saturdayDelivery)
 
         Case 6000 To 6119
           '6000-6119 series are custom carrier class for UPS Freight

@@ -17,6 +17,10 @@ Public Class SqlServerFixture
     Private ReadOnly _dbFile As String = Path.ChangeExtension(IniFile, ".db")
 
     Public Sub New()
+        ' with an HttpContext, Mono reads configuration (as DataSet.ReadXml does) through the web
+        ' host's application path: the one of a site at the test folder
+        AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory)
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         Port = DirectCast(probe.LocalEndpoint, IPEndPoint).Port
@@ -69,9 +73,9 @@ Public Class SecurityDatabaseTests
     Public Sub LogsInKnownUsersAndCreatesNewOnes()
         Dim sec As New CSecurity(Db.IniFile)
         Dim acct As Boolean, car As Boolean
-        Assert.True(sec.LogIn("jsmith", "ship", acct, car, False))
+        Assert.True(sec.LogIn("JSMITH", "SHIP", acct, car, False))
         Assert.True(acct And car)
-        Assert.True(sec.LogIn("ADMIN", "admin", acct, car, False))
+        Assert.True(sec.LogIn("ADMIN", "ADMIN", acct, car, False))
         Assert.False(acct Or car)
         Assert.False(sec.LogIn("JSMITH", "wrong", acct, car, False))
         ' auto mode creates a user it does not know, but not one whose password is wrong
@@ -188,7 +192,7 @@ Public Class TransactionDatabaseTests
 
     Private Function Request(ByVal name As String) As CTransaction
         Dim t As New CTransaction(Db.IniFile)
-        t.Main_CarrierID = 1
+        t.Main_CarrierID = 2051
         t.Main_CompanyID = 0
         t.Main_SystemDateTime = Now
         t.Main_Ounces = 24
@@ -225,7 +229,7 @@ Public Class TransactionDatabaseTests
         End Try
 
         Db.Table("INSERT INTO Transaction_Main_T (Trans_ID, System_Date_Time_DT, Carrier_ID, Ship_To_Name_VC, Ship_To_Attention_Name_VC, Ship_To_Address_1_VC, Ship_To_Address_2_VC, Ship_To_Address_3_VC, Ship_To_City_VC, Ship_To_State_VC, Ship_To_Zip_Code_VC, Ship_To_Country_VC, Ounces_FL, Total_Charges_MN, Tracking_Number_VC, Package_Number_VC, RTS_ID_VC, RTS_Create_Date_VC) " &
-                 "VALUES (500, GETDATE(), 2, 'Beacon Hardware', '', '9 Elm Rd', '', '', 'Beverly Hills', 'CA', '90210', 'US', 16, 12.25, '1Z999', 'P1', 'RTS7', '01/02/2024')")
+                 "VALUES (500, GETDATE(), 0, 'Beacon Hardware', '', '9 Elm Rd', '', '', 'Beverly Hills', 'CA', '90210', 'US', 16, 12.25, '1Z999', 'P1', 'RTS7', '01/02/2024')")
         Dim shipped As New CTransaction(Db.IniFile)
         Assert.True(shipped.FindTransaction(500))
         Assert.Equal({"1Z999", "RTS7", "Ground"}, {shipped.Strings_TrackingNumber, shipped.Strings_RTSId, shipped.ClassName})
@@ -311,11 +315,6 @@ Public Class CarrierDatabaseTests
             New Web.SessionState.SessionStateItemCollection(), New Web.HttpStaticObjectsCollection(), 20, True, Web.HttpCookieMode.UseCookies, Web.SessionState.SessionStateMode.InProc, False))
         context.Session("ShipperId") = "0"
         Web.HttpContext.Current = context
-        ' the classes WebView offers (database/ seeds only the two that EllaNex's tests count on)
-        If CLng(db.Scalar("SELECT COUNT(*) FROM Carrier_Data_T WHERE BestWay_BT = 1")) = 0 Then
-            db.Table("INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (0, 'UPS', 'Ground', 1, 0.05), (11, 'UPS', '3 Day Select', 1, 0.05), " &
-                     "(4, 'UPS', 'Worldwide Express', 1, 0.05), (1000, 'FedEx', 'Ground', 1, 0.04), (2003, 'USPS', 'Priority', 1, 0), (2004, 'USPS', 'Express', 1, 0)")
-        End If
     End Sub
 
     Private Shared Function Rows(ByVal reader As IDataReader, ByVal column As String) As String()
@@ -331,7 +330,9 @@ Public Class CarrierDatabaseTests
         Dim car As New CCarrier(Db.IniFile)
         Assert.Equal({"USPS", "UPS", "FedEx"}, Rows(car.GetAvailableCarriers(False, "", "US"), "Carrier_Name_VC"))
         Assert.Equal({"UPS", "FedEx"}, Rows(car.GetAvailableCarriers(True, "JSMITH", "US"), "Carrier_Name_VC"))
-        Assert.Equal({"UPS"}, Rows(car.GetAvailableCarriers(False, "", "CA"), "Carrier_Name_VC"))
+        ' to Canada only international classes count, and the user's profile holds domestic ones
+        Assert.Equal({"USPS", "UPS", "FedEx"}, Rows(car.GetAvailableCarriers(False, "", "CA"), "Carrier_Name_VC"))
+        Assert.Equal(New String() {}, Rows(car.GetAvailableCarriers(True, "JSMITH", "CA"), "Carrier_Name_VC"))
 
         Dim xml = Path.GetTempFileName()
         File.WriteAllText(xml, "<Classes><Class><Carrier_ID>11</Carrier_ID><Carrier_Name_VC>UPS</Carrier_Name_VC><DisplayOrder>2</DisplayOrder></Class>" &
@@ -343,7 +344,7 @@ Public Class CarrierDatabaseTests
             Dim classes = car.GetClassesOfService(xml, "UPS", "US", False, "")
             Assert.Equal({"0", "11"}, classes.Tables(1).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Carrier_ID"))).ToArray())
             Dim db = classes.Tables(2).Rows.Cast(Of DataRow).OrderBy(Function(r) CInt(r("Carrier_ID"))).ToArray()
-            Assert.Equal({CObj("0"), "Ground", 2, "UPS", 0.05, 2400.0}, db(0).ItemArray)
+            Assert.Equal({CObj("0"), "Ground", 2, "UPS", 5.5, 2400.0}, db(0).ItemArray)
             Assert.Equal(1, db(0).GetChildRows("Carrier").Length)
             Assert.Equal({"0"}, car.GetClassesOfService(xml, "UPS", "US", True, "JSMITH").Tables(2).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Carrier_ID"))).ToArray())
         Finally

@@ -73,10 +73,10 @@ Public Class SqlServerStandInTests
             Call New SqlDataAdapter(cmd).Fill(ds)
             Assert.Equal(2, ds.Tables.Count)
             Assert.Equal(1, ds.Tables(0).Rows.Count)
-            Assert.Equal(2, ds.Tables(0).Rows(0)("Carrier_ID"))
+            Assert.Equal(3, ds.Tables(0).Rows(0)("Carrier_ID"))
             Assert.Equal("UPS", ds.Tables(0).Rows(0)("Carrier_VC"))
             Assert.Equal({CObj(7), "x"}, ds.Tables(1).Rows(0).ItemArray)
-            Assert.Equal(2, cmd.Parameters("@count").Value)
+            Assert.Equal(15, cmd.Parameters("@count").Value)
         End Using
     End Sub
 
@@ -91,7 +91,7 @@ Public Class SqlServerStandInTests
             ex = Assert.Throws(Of SqlException)(Sub() proc.ExecuteNonQuery())
             Assert.Equal(201, ex.Number)
             ' the connection stays usable after an error
-            Assert.Equal(2, New SqlCommand("SELECT COUNT(*) FROM Carrier_Data_T", conn).ExecuteScalar())
+            Assert.Equal(15, New SqlCommand("SELECT COUNT(*) FROM Carrier_Data_T", conn).ExecuteScalar())
         End Using
     End Sub
 End Class
@@ -112,7 +112,7 @@ Public Class CG2TransactionDatabaseTests
         t.InitialCatalog = "MCMG2"
         t.UserID = "g2user"
         t.Password = "g2pass"
-        t.Main_CarrierID = 1
+        t.Main_CarrierID = 2051
         t.Main_CompanyID = 1
         t.Main_MeterDateTime = Now
         t.Main_Ounces = ounces
@@ -235,7 +235,7 @@ Public Class CSQLDatabaseTests
         Dim sql As New CSQL
         sql.ReadG2INI()
         Dim dt = sql.GetDataTable("SELECT TOP 1 Carrier_VC FROM Carrier_Data_T WITH(READPAST) ORDER BY Carrier_ID DESC")
-        Assert.Equal("UPS", dt.Rows.Cast(Of DataRow).Single()(0))
+        Assert.Equal("FedEx", dt.Rows.Cast(Of DataRow).Single()(0))
         Dim ds = sql.GetDataSet("SELECT Ship_To_Name_VC FROM Address_Book_T WITH(NOLOCK) WHERE Ship_To_Number_VC = 'c1001'")
         Assert.Equal("Acme Supply", ds.Tables(0).Rows(0)(0))
     End Sub

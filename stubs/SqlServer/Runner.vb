@@ -189,16 +189,19 @@ Friend Class Runner
         Dim sample As Object = Nothing
         Dim maxText As Integer = 0
         Dim fitsInt As Boolean = True
+        Dim anyDouble As Boolean = False
         For Each row As Object() In rows
             Dim v As Object = row(col)
             If v Is Nothing OrElse TypeOf v Is DBNull Then Continue For
             If sample Is Nothing Then sample = v
             If TypeOf v Is String Then maxText = Math.Max(maxText, DirectCast(v, String).Length)
             If TypeOf v Is Byte() Then maxText = Math.Max(maxText, DirectCast(v, Byte()).Length)
+            If TypeOf v Is Double Then anyDouble = True
             If TypeOf v Is Long AndAlso (CLng(v) > Integer.MaxValue OrElse CLng(v) < Integer.MinValue) Then fitsInt = False
         Next
         If d = "" AndAlso sample IsNot Nothing Then
-            If TypeOf sample Is Long OrElse TypeOf sample Is Integer Then d = "INT"
+            ' an expression column holding whole and fractional numbers (IFNULL(x, 0)) is FLOAT
+            If TypeOf sample Is Long OrElse TypeOf sample Is Integer Then d = If(anyDouble, "FLOAT", "INT")
             If TypeOf sample Is Double Then d = "FLOAT"
             If TypeOf sample Is Byte() Then d = "VARBINARY"
             If TypeOf sample Is Boolean Then d = "BIT"
