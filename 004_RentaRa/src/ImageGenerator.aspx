@@ -1,2 +1,2 @@
-<%@ Page Language="VB" Inherits="RentaRa.ImageGenerator" %>
+<%@ Page Language="VB" Inherits="RentaRa.ImageGenerator" AutoEventWireup="false" %>
 

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" Inherits="RentaRa.Login" %>
+<%@ Page Language="VB" Inherits="RentaRa.Login" AutoEventWireup="false" %>
 <!DOCTYPE html>
 <html>
 <head runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" Inherits="RentaRa.Logout" %>
+<%@ Page Language="VB" Inherits="RentaRa.Logout" AutoEventWireup="false" %>
 <!DOCTYPE html>
 <html>
 <head>

@@ -988,7 +988,7 @@ Partial Public Class _Default
 
         Context.Cache("AddressSearch") = "AddressBook"
 
-        If Context.Cache("AddressBookSorting") IsNot Nothing Then
+        If Context.Cache("AddBookSorting") IsNot Nothing Then
 
             If Not Context.Cache("AddBookSorting") Then
 

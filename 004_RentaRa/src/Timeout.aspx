@@ -1,4 +1,4 @@
-<%@ Page Language="VB" Inherits="RentaRa.Timeout" %>
+<%@ Page Language="VB" Inherits="RentaRa.Timeout" AutoEventWireup="false" %>
 <!DOCTYPE html>
 <html>
 <head id="Head1" runat="server">

@@ -22,6 +22,12 @@ Public Class SiteFixture
         Dim here As String = AppDomain.CurrentDomain.BaseDirectory
         Dim source As String = Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "src"))
         Copy(source, Site)
+        ' The test-owned TestSession.aspx (see its header) goes into this copy only, open to anonymous users
+        File.Copy(Path.Combine(source, "..", "tests", "TestSession.aspx"), Path.Combine(Site, "TestSession.aspx"))
+        File.Copy(Path.Combine(source, "..", "tests", "TestAuto.aspx"), Path.Combine(Site, "TestAuto.aspx"))
+        Dim config As String = Path.Combine(Site, "web.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("</configuration>",
+            "<location path=""TestSession.aspx""><system.web><authorization><allow users=""*"" /></authorization></system.web></location></configuration>"))
         Dim sqlPort As Integer = FreePort(), webPort As Integer = FreePort()
         File.WriteAllText(Path.Combine(Site, "App_Data", "Connection", "MCMG2.INI"),
                           "Provider=SQLOLEDB;Persist Security Info=False;User ID=sa;Password=webview;Initial Catalog=MCMG2;Data Source=127.0.0.1," & sqlPort)
@@ -79,11 +85,27 @@ Public Class Browser
         Return Send(path, Nothing)
     End Function
 
-    ' Posts the page's hidden fields with the given fields back to the page
+    ' Posts the page's fields as a browser does (enabled inputs but buttons, checked radios and check
+    ' boxes, selected options, text areas) with the given fields (the clicked button, edits) back to the page
     Public Function Post(ByVal path As String, ByVal ParamArray fields As String()) As String
         Dim form As New Specialized.NameValueCollection()
-        For Each m As Match In Regex.Matches(Page, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
-            form(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        For Each m As Match In Regex.Matches(Page, "<input\b[^>]*>")
+            Dim a As Dictionary(Of String, String) = Attributes(m.Value), type As String = a("type").ToLower()
+            If a("name") Is Nothing OrElse a("disabled") IsNot Nothing OrElse {"submit", "button", "image", "reset"}.Contains(type) Then Continue For
+            If (type = "radio" OrElse type = "checkbox") AndAlso a("checked") Is Nothing Then Continue For
+            form(a("name")) = If(a("value"), If(type = "checkbox", "on", ""))
+        Next
+        For Each m As Match In Regex.Matches(Page, "<select\b([^>]*)>(.*?)</select>", RegexOptions.Singleline)
+            Dim a As Dictionary(Of String, String) = Attributes(m.Groups(1).Value), chosen As String = Nothing
+            For Each o As Match In Regex.Matches(m.Groups(2).Value, "<option\b[^>]*>")
+                Dim oa As Dictionary(Of String, String) = Attributes(o.Value)
+                If chosen Is Nothing OrElse oa("selected") IsNot Nothing Then chosen = oa("value")
+                If oa("selected") IsNot Nothing Then Exit For
+            Next
+            If a("disabled") Is Nothing AndAlso chosen IsNot Nothing Then form(a("name")) = chosen
+        Next
+        For Each m As Match In Regex.Matches(Page, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.Singleline)
+            form(Attributes(m.Groups(1).Value)("name")) = WebUtility.HtmlDecode(m.Groups(2).Value)
         Next
         For i As Integer = 0 To fields.Length - 1 Step 2
             form(fields(i)) = fields(i + 1)
@@ -93,6 +115,15 @@ Public Class Browser
             body.Append(Uri.EscapeDataString(key)).Append("="c).Append(Uri.EscapeDataString(form(key))).Append("&"c)
         Next
         Return Send(path, body.ToString())
+    End Function
+
+    ' A tag's attributes, decoded; absent ones read as Nothing (type as "text")
+    Private Shared Function Attributes(ByVal tag As String) As Dictionary(Of String, String)
+        Dim a As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {{"name", Nothing}, {"value", Nothing}, {"type", "text"}, {"disabled", Nothing}, {"checked", Nothing}, {"selected", Nothing}}
+        For Each m As Match In Regex.Matches(tag, "\s([\w:-]+)(?:=""([^""]*)"")?")
+            a(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        Return a
     End Function
 
     Private Function Send(ByVal path As String, ByVal body As String) As String
@@ -117,6 +148,15 @@ Public Class Browser
             Page = New StreamReader(response.GetResponseStream()).ReadToEnd()
         End Using
         Return Page
+    End Function
+
+    ' Logs in through the test-owned TestSession.aspx: the session Login.aspx makes after its licence
+    ' check, with the licence's values (transactions per day, AV level, international, certified forms)
+    Public Function LogInAs(ByVal user As String, ByVal password As String, Optional ByVal transPerDay As Integer = -1,
+                            Optional ByVal avLevel As Integer = 0, Optional ByVal intl As Boolean = True, Optional ByVal certForms As Boolean = True) As Boolean
+        [Get](String.Format("TestSession.aspx?user={0}&pass={1}&tpd={2}&av={3}&intl={4}&cert={5}",
+                            Uri.EscapeDataString(user), Uri.EscapeDataString(password), transPerDay, avLevel, If(intl, 1, 0), If(certForms, 1, 0)))
+        Return Location <> ""
     End Function
 
     Public Function Bytes(ByVal path As String) As Byte()

@@ -4,7 +4,7 @@ CREATE PROCEDURE GetAddressSearchResultsSorted
     @SearchValue VARCHAR(50), @SearchBy INT, @MatchBy INT, @UserName VARCHAR(50),
     @SortExpression VARCHAR(50), @StartRowIndex INT, @MaximumRows INT
 AS
-SELECT Ship_To_ID, Ship_To_Number_VC, Ship_To_Name_VC, Ship_To_Address_1_VC, Ship_To_City_VC, Ship_To_State_VC, Ship_To_Zip_Code_VC, Ship_To_Country_VC, Ship_To_Attn_Name_VC
+SELECT Ship_To_ID, Ship_To_Number_VC, Ship_To_Name_VC, Ship_To_Address_1_VC, Ship_To_Address_2_VC, Ship_To_Address_3_VC, Ship_To_Residential_Flag_BT, Ship_To_City_VC, Ship_To_State_VC, Ship_To_Zip_Code_VC, Ship_To_Country_VC, Ship_To_Attn_Name_VC
 FROM Address_Book_T
 WHERE (@SearchValue IS NULL OR @SearchValue = '' OR (@MatchBy = 0 AND CASE WHEN @SearchBy = 0 THEN Ship_To_Number_VC ELSE Ship_To_Name_VC END LIKE '%' || @SearchValue || '%') OR (@MatchBy = 1 AND CASE WHEN @SearchBy = 0 THEN Ship_To_Number_VC ELSE Ship_To_Name_VC END LIKE @SearchValue || '%') OR (@MatchBy = 2 AND CASE WHEN @SearchBy = 0 THEN Ship_To_Number_VC ELSE Ship_To_Name_VC END = @SearchValue))
   AND (@UserName = 'ADMIN' OR IFNULL(Available_To_Name_VC, '') = '' OR Available_To_Name_VC = @UserName)
