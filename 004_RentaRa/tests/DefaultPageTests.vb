@@ -113,8 +113,12 @@ Public Class DefaultPageTests
         cfg.USPSCertifiedForms = True : cfg.USPSCertifiedFormsURL = "127.0.0.1/forms" : cfg.USPSCertifiedFormsLoginId = "certuser"
         Assert.True(cfg.UpdateConfigFile())
         Dim b As Browser = Open("ADMIN", "admin")
+        ' the ship-to search of the Request To Ship tab lists the address book's matches
+        Dim page As String = Click(b, "btnAddressSearch", "txtFindAddress", "C100", "ddlAddressMatchBy", "1")
+        Assert.Contains("C1001", page)
+        Assert.Contains("C1002", page)
         ' ship-to from the address book
-        Dim page As String = Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
+        page = Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
         Assert.Equal("C1002", Value(page, "txtShipToNumber"))
         Assert.Equal("90210", Value(page, "txtShipToZipCode"))
         ' weight, carrier and class: the rate
