@@ -119,12 +119,39 @@ Public Class RatingDatabaseTests
     End Sub
 End Class
 
-''' <summary>Address validation through the database's procedures (AVOptions_T: Accumail on SQL Server).</summary>
+''' <summary>001's address validation server (AddressValidationServer.exe) under Mono on a free port of 127.0.0.1.</summary>
+Public Class AddressServerFixture
+    Implements IDisposable
+
+    Public ReadOnly Port As Integer
+    Private ReadOnly _server As Process
+
+    Public Sub New()
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Port = DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        _server = Process.Start(New ProcessStartInfo("mono", "AddressValidationServer.exe " & Port & " 127.0.0.1") With {
+            .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False, .RedirectStandardOutput = True})
+        _server.StandardOutput.ReadLine()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _server.Kill()
+        _server.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>Address validation through the database's procedures (AVOptions_T: Accumail on SQL Server) or the remote server.</summary>
 Public Class AddressValidationDatabaseTests
     Inherits DatabaseTest
+    Implements IClassFixture(Of AddressServerFixture)
 
-    Public Sub New(ByVal db As SqlServerFixture)
+    Private ReadOnly _server As AddressServerFixture
+
+    Public Sub New(ByVal db As SqlServerFixture, ByVal server As AddressServerFixture)
         MyBase.New(db)
+        _server = server
     End Sub
 
     Private Function Validate(ByVal street As String, ByVal zip As String) As CAddressValidation
@@ -150,4 +177,38 @@ Public Class AddressValidationDatabaseTests
         Assert.StartsWith("The ZIP code was not found", bad.AVResultCodeMessage)
         Assert.Equal("6", Validate("", "90210").AVResultCode)
     End Sub
+
+    <Fact>
+    Public Sub ValidatesGoodAndBadAddressesOnTheRemoteServer()
+        Db.Table("UPDATE AVRemote_T SET Server_Name_VC = '127.0.0.1', Port_Number_IN = " & _server.Port)
+        Db.Table("UPDATE AVOptions_T SET AV_Database_Options_IN = 3")
+        ' a web host where no MailRoom Toolkit is registered: the engines' stand-ins load from a
+        ' private folder that CreateObject does not search, so Accumail is asked through the wrapper
+        Dim folder = Path.Combine(Path.GetTempPath(), "nosatori" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "engines"))
+        For Each f In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll*")
+            File.Copy(f, Path.Combine(folder, If(Path.GetFileName(f) = "AddressEngines.dll", "engines", ""), Path.GetFileName(f)))
+        Next
+        Dim domain = AppDomain.CreateDomain("nosatori", Nothing, New AppDomainSetup With {.ApplicationBase = folder, .PrivateBinPath = "engines", .ConfigurationFile = Path.Combine(folder, "AlvoTor.Tests.dll.config")})
+        Try
+            Dim remote = DirectCast(domain.CreateInstanceAndUnwrap(GetType(RemoteValidation).Assembly.FullName, GetType(RemoteValidation).FullName), RemoteValidation)
+            Assert.Equal({"True", "BEACON HARDWARE", "100 N MAIN ST", "SPRINGFIELD", "IL", "62701-4528", "3MNT", "", "The address has been successfully coded."}, remote.Validate(Db.IniFile, "100 north main street", "springfield", "il", "62701"))
+            Assert.Equal({"False", Nothing, Nothing, Nothing, Nothing, Nothing, "", "6", "No street address was given."}, remote.Validate(Db.IniFile, "", "springfield", "il", "62701"))
+        Finally
+            AppDomain.Unload(domain)
+            Process.Start("rm", "-rf '" & folder & "'").WaitForExit()
+            Db.Table("UPDATE AVOptions_T SET AV_Database_Options_IN = 0")
+        End Try
+    End Sub
+End Class
+
+''' <summary>ValidateAddress in another application domain; answers validated, Out* fields, correction and result codes.</summary>
+Public Class RemoteValidation
+    Inherits MarshalByRefObject
+
+    Public Function Validate(ByVal ini As String, ByVal street As String, ByVal city As String, ByVal state As String, ByVal zip As String) As String()
+        Dim av As New CAddressValidation(ini) With {.InCompanyName = "Beacon Hardware", .InAddress1 = street, .InAddress2 = "", .InAddress3 = "", .InCity = city, .InState = state, .InZIPCode = zip}
+        av.ValidateAddress()
+        Return {av.AddressValidated.ToString(), av.OutCompanyName, av.OutAddress1, av.OutCity, av.OutState, av.OutZIPCode, av.AVCorrectionCodes, av.AVResultCode, av.AVResultCodeMessage}
+    End Function
 End Class

@@ -1,8 +1,6 @@
 Imports System.IO
 Imports Xunit
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' Runs each test in a fresh working directory, with the shipped USPS rate files at hand in
 ''' RatesDir.

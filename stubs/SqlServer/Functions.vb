@@ -1,12 +1,13 @@
-' SQL Server stand-in: the T-SQL functions that the product's SQL calls, as SQLite functions, and
-' XML_ROWS(doc), which stands in for OPENXML in procedures: the child elements of the document's
-' root as a JSON array of objects (element name: text), for SQLite's json_each and json_extract.
+' SQL Server stand-in: the T-SQL functions that the product's SQL calls, as SQLite functions, LIKE
+' with T-SQL's patterns (in place of SQLite's own), and XML_ROWS(doc), which stands in for OPENXML
+' in procedures: the child elements of the document's root as a JSON array of objects (element
+' name: text), for SQLite's json_each and json_extract.
 Imports Mono.Data.Sqlite
 
 Friend Module Functions
     Public Sub Register()
         For Each t As Type In {GetType(LenFunction), GetType(GetDateFunction), GetType(LeftFunction),
-                               GetType(RightFunction), GetType(CharIndexFunction), GetType(YearFunction), GetType(MonthFunction), GetType(DayFunction), GetType(XmlRowsFunction)}
+                               GetType(RightFunction), GetType(CharIndexFunction), GetType(YearFunction), GetType(MonthFunction), GetType(DayFunction), GetType(XmlRowsFunction), GetType(LikeFunction)}
             SqliteFunction.RegisterFunction(t)
         Next
     End Sub
@@ -89,6 +90,49 @@ Friend Module Functions
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object
             Return DatePart(args(0), Function(d) d.Day)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' x LIKE pattern (SQLite calls like(pattern, x)) as T-SQL reads the pattern: % and _, and the
+    ''' classes [abc], [a-c] and [^abc], so that the escapes [%], [_] and [[] match the character
+    ''' itself; letter case is ignored, as in the default collation.
+    ''' </summary>
+    <SqliteFunction(Name:="LIKE", Arguments:=2, FuncType:=FunctionType.Scalar)>
+    Private Class LikeFunction
+        Inherits SqliteFunction
+        Public Overrides Function Invoke(ByVal args() As Object) As Object
+            If IsNull(args(0)) OrElse IsNull(args(1)) Then Return DBNull.Value
+            Dim pattern As String = Convert.ToString(args(0), Globalization.CultureInfo.InvariantCulture)
+            Dim sb As New StringBuilder("^")
+            Dim i As Integer = 0
+            While i < pattern.Length
+                Dim c As Char = pattern(i)
+                Dim close As Integer = If(c = "["c AndAlso i + 2 <= pattern.Length, pattern.IndexOf("]"c, i + 2), -1)
+                If c = "%"c Then
+                    sb.Append(".*")
+                ElseIf c = "_"c Then
+                    sb.Append(".")
+                ElseIf close > 0 Then
+                    Dim body As String = pattern.Substring(i + 1, close - i - 1)
+                    sb.Append("[")
+                    If body.Length > 1 AndAlso body(0) = "^"c Then
+                        sb.Append("^")
+                        body = body.Substring(1)
+                    End If
+                    For Each b As Char In body
+                        sb.Append(If(b = "-"c, "-", RegularExpressions.Regex.Escape(b.ToString())))
+                    Next
+                    sb.Append("]")
+                    i = close
+                Else
+                    sb.Append(RegularExpressions.Regex.Escape(c.ToString()))
+                End If
+                i += 1
+            End While
+            Dim value As String = Convert.ToString(args(1), Globalization.CultureInfo.InvariantCulture)
+            Return If(RegularExpressions.Regex.IsMatch(value, sb.Append("\z").ToString(), RegularExpressions.RegexOptions.IgnoreCase Or
+                RegularExpressions.RegexOptions.Singleline Or RegularExpressions.RegexOptions.CultureInvariant), 1L, 0L)
         End Function
     End Class
 
