@@ -4,52 +4,6 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
 
-''' <summary>
-''' Starts the SQL Server stand-in (stubs/SqlServer) on a free port of 127.0.0.1 with a fresh
-''' database built from database/, for the tests of one class.
-''' </summary>
-Public Class SqlServerFixture
-    Implements IDisposable
-
-    Public ReadOnly Port As Integer
-    Private ReadOnly _server As Process
-    Private ReadOnly _dbFile As String = Path.Combine(Path.GetTempPath(), "mcmg2" & Guid.NewGuid().ToString("N") & ".db")
-
-    Public Sub New()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Port = DirectCast(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServer.exe")
-        _server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & Port & " """ & _dbFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        ' the stand-in writes its first line once it listens
-        _server.StandardOutput.ReadLine()
-    End Sub
-
-    Public ReadOnly Property ConnectionString As String
-        Get
-            Return "Data Source=127.0.0.1," & Port & ";Initial Catalog=MCMG2;User ID=g2user;Password=g2pass"
-        End Get
-    End Property
-
-    Public Function Table(ByVal sql As String) As DataTable
-        Dim dt As New DataTable
-        Using conn As New SqlConnection(ConnectionString)
-            Dim da As New SqlDataAdapter(sql, conn)
-            da.Fill(dt)
-        End Using
-        Return dt
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _server.Kill()
-        _server.WaitForExit()
-        For Each f As String In {_dbFile, _dbFile & "-wal", _dbFile & "-shm"}
-            File.Delete(f)
-        Next
-    End Sub
-End Class
-
 ''' <summary>The stand-in's own rules that the database jobs rest on, through SqlClient.</summary>
 Public Class SqlServerStandInTests
     Implements IClassFixture(Of SqlServerFixture)
