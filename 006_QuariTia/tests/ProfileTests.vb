@@ -63,6 +63,39 @@ Public Class CProfileTests
         Assert.Equal(0, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & copyID).Rows.Count)
         Assert.Equal(1, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & sourceID).Rows.Count)
     End Sub
+
+    ''' <summary>The designer's save of a seeded profile; the profile is put back afterwards for the other tests.</summary>
+    <Fact>
+    Public Sub DesignerSavesChangedQueryAndTranslationsThatTheEngineThenRuns()
+        Dim original As String = Db.Mcmg2("SELECT SELECT_SQL_TX FROM DI_Query_T WHERE AA_ID = 1").Rows(0)(0)
+        Dim p As New CProfile(IniPath)
+        Try
+            Assert.True(p.LoadEventProfileObject(1))
+            p.Assigned_Action_ID = 1
+            p.Select_Query = original.Replace("WHERE", "WHERE ""accounts"".""acct_status"" <> 'H' AND")
+            p.Insert_Query = "" : p.Update_Query = ""
+            Assert.True(p.UpdateCachedQueryTable())
+            Dim t As New CTranslation
+            t.UpdateTranslationsTable("Closed", "Closed", "C")
+            p.ColumnTranslationsTable = t.ColumnTranslationsTable
+            p.Fields_Mapped_ID = 3
+            p.BeginTransaction()
+            Assert.True(p.UpdateEventProfile())
+            p.InsertColumnTranslations()
+            p.CommitTransaction()
+
+            Assert.Equal(p.Select_Query, Db.Mcmg2("SELECT SELECT_SQL_TX FROM DI_Query_T WHERE AA_ID = 1").Rows(0)(0))
+            Assert.Equal({"A", "H", "C"}, Db.Mcmg2("SELECT CT_Server_Value_VC FROM DI_Column_Translations_T WHERE FM_ID = 3 ORDER BY CT_ID").Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
+            Dim xml As String = ""
+            Assert.True(NewCMDI().ExecuteEnhancedDBI(4, "A", xml, "Number", CMDI.MatchBy.StartOfField))
+            Assert.Contains("A100", xml)
+            Assert.True(NewCMDI().ExecuteEnhancedDBI(4, "Bolt", xml, "Name", CMDI.MatchBy.StartOfField))
+            Assert.Equal("<EnhancedDBI />", xml)
+        Finally
+            Db.Mcmg2("UPDATE DI_Query_T SET SELECT_SQL_TX = '" & original.Replace("'", "''") & "' WHERE AA_ID = 1")
+            Db.Mcmg2("DELETE FROM DI_Column_Translations_T WHERE CT_Server_Value_VC = 'C'")
+        End Try
+    End Sub
 End Class
 
 ''' <summary>Scripts compiled by CScripting against the Interfaces.dll at the engine's path.</summary>
@@ -94,6 +127,30 @@ Public Class CScriptingTests
         table.Rows.Add("first") : table.Rows.Add("second")
         DirectCast(action, Interfaces.CInterfaces.IData).ModifyData(table)
         Assert.Equal({"second", "1"}, table.Rows(0).ItemArray.Select(Function(v) v.ToString()).ToArray())
+    End Sub
+
+    ''' <summary>The running program here is the test host, so this run's Interfaces.dll is put beside it.</summary>
+    <Fact>
+    Public Sub ColumnAndActionScriptsCompileAgainstTheInterfacesBesideTheProgram()
+        Dim beside As String = Path.Combine(Path.GetDirectoryName(Windows.Forms.Application.ExecutablePath), "Interfaces.dll")
+        File.Copy(GetType(Interfaces.CInterfaces).Assembly.Location, beside, True)
+        Try
+            Dim results As CodeDom.Compiler.CompilerResults = Nothing
+            Dim column As Interfaces.CInterfaces.IColumn = Nothing
+            Assert.True(New CScripting().CompileColumnScript(Build(CScripting.ScriptType.ColumnScript, "Return CStr(value).ToUpper()"), results, column))
+            Assert.Equal("ACTIVE", column.ReturnColumnValue("active"))
+            Assert.False(New CScripting().CompileColumnScript(Build(CScripting.ScriptType.ColumnScript, "Return NoSuchThing(value)"), results, column))
+            Assert.Contains(results.Errors.Cast(Of CodeDom.Compiler.CompilerError)(), Function(e) e.ErrorText.Contains("NoSuchThing"))
+
+            Dim action As Interfaces.CInterfaces.IData = Nothing
+            Assert.True(New CScripting().CompileActionScript(Build(CScripting.ScriptType.ActionScript, "data.Columns.Add(""Checked"", GetType(Boolean), ""True"")"), results, action))
+            Dim table As New DataTable
+            table.Columns.Add("Name")
+            action.ModifyData(table)
+            Assert.True(table.Columns.Contains("Checked"))
+        Finally
+            File.Delete(beside)
+        End Try
     End Sub
 
     <Fact>

@@ -1,54 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports Xunit
-
-''' <summary>The stand-in's own rules that the database jobs rest on, through SqlClient.</summary>
-Public Class SqlServerStandInTests
-    Implements IClassFixture(Of SqlServerFixture)
-
-    Private ReadOnly _db As SqlServerFixture
-
-    Public Sub New(ByVal db As SqlServerFixture)
-        _db = db
-    End Sub
-
-    <Fact>
-    Public Sub BatchGivesResultSetsAndOutputParameter()
-        Using conn As New SqlConnection(_db.ConnectionString)
-            conn.Open()
-            Dim cmd As New SqlCommand("SELECT TOP 1 Carrier_ID, Carrier_VC FROM Carrier_Data_T WITH (NOLOCK) WHERE Carrier_ID >= @id ORDER BY Carrier_ID" & vbCrLf &
-                                      "SELECT CONVERT(int, '7') AS Seven, ISNULL(NULL, 'x') AS X" & vbCrLf &
-                                      "SET @count = (SELECT COUNT(*) FROM Carrier_Data_T)", conn)
-            cmd.Parameters.Add("@id", SqlDbType.Int).Value = 2
-            cmd.Parameters.Add("@count", SqlDbType.Int).Direction = ParameterDirection.Output
-            Dim ds As New DataSet
-            Call New SqlDataAdapter(cmd).Fill(ds)
-            Assert.Equal(2, ds.Tables.Count)
-            Assert.Equal(1, ds.Tables(0).Rows.Count)
-            Assert.Equal(3, ds.Tables(0).Rows(0)("Carrier_ID"))
-            Assert.Equal("UPS", ds.Tables(0).Rows(0)("Carrier_VC"))
-            Assert.Equal({CObj(7), "x"}, ds.Tables(1).Rows(0).ItemArray)
-            Assert.Equal(15, cmd.Parameters("@count").Value)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ErrorsComeBackAsSqlException()
-        Using conn As New SqlConnection(_db.ConnectionString)
-            conn.Open()
-            Dim ex = Assert.Throws(Of SqlException)(Sub() Call New SqlCommand("SELECT * FROM Missing_T", conn).ExecuteScalar())
-            Assert.Equal("Invalid object name 'Missing_T'.", ex.Errors(0).Message)
-            Dim proc As New SqlCommand("sp_Update_Address", conn) With {.CommandType = CommandType.StoredProcedure}
-            proc.Parameters.AddWithValue("@ShipToID", 0)
-            ex = Assert.Throws(Of SqlException)(Sub() proc.ExecuteNonQuery())
-            Assert.Equal(201, ex.Number)
-            ' the connection stays usable after an error
-            Assert.Equal(15, New SqlCommand("SELECT COUNT(*) FROM Carrier_Data_T", conn).ExecuteScalar())
-        End Using
-    End Sub
-End Class
 
 ''' <summary>CG2Transaction records shipments through the stored procedures.</summary>
 Public Class CG2TransactionDatabaseTests

@@ -16,6 +16,8 @@ End Class
 Friend Class Runner
     Public ReadOnly Vars As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
     Public ReturnValue As Integer
+    ''' <summary>SET NO_BROWSETABLE ON (SqlClient's CommandBehavior.KeyInfo): a SELECT from one table describes its base columns.</summary>
+    Public Browse As Boolean
     Private ReadOnly _db As SqliteConnection
     Private ReadOnly _out As TokenWriter
     Private _returned As Boolean
@@ -54,6 +56,8 @@ Friend Class Runner
                     RunOne(s.Else)
                 End If
             Case "BLOCK" : Run(s.Body)
+            Case "NOOP"
+                If s.Tokens.Count = 3 AndAlso s.Tokens(1).Is("NO_BROWSETABLE") Then Browse = s.Tokens(2).Is("ON")
             Case "RETURN"
                 ReturnValue = If(s.Tokens.Count > 1, Convert.ToInt32(Scalar(s.Tokens.GetRange(1, s.Tokens.Count - 1))), 0)
                 _returned = True
@@ -110,7 +114,7 @@ Friend Class Runner
         Using cmd As SqliteCommand = Command(Rewrite(toks))
             If toks(0).Is("SELECT") Then
                 Using reader As SqliteDataReader = cmd.ExecuteReader()
-                    SendResult(reader)
+                    SendResult(reader, If(Browse, BaseTable(toks), Nothing))
                 End Using
             Else
                 Dim n As Integer = cmd.ExecuteNonQuery()
@@ -155,7 +159,46 @@ Friend Class Runner
         End Try
     End Function
 
-    Private Sub SendResult(ByVal reader As SqliteDataReader)
+    ''' <summary>The table of SELECT ... FROM table [WHERE/ORDER BY ...], or Nothing for a join or no table.</summary>
+    Private Shared Function BaseTable(ByVal toks As List(Of Token)) As String
+        Dim depth As Integer = 0
+        For i As Integer = 1 To toks.Count - 2
+            If toks(i).Is("(") Then depth += 1
+            If toks(i).Is(")") Then depth -= 1
+            If depth <> 0 OrElse Not toks(i).Is("FROM") Then Continue For
+            If toks.FindLastIndex(Function(x) x.Is("JOIN", ",")) > i Then Return Nothing
+            Dim t As Integer = If(i + 3 < toks.Count AndAlso toks(i + 1).Text.Trim(""""c).ToLowerInvariant() = "dbo" AndAlso toks(i + 2).Is("."), i + 3, i + 1)
+            Return toks(t).Text.Trim(""""c)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Browse-mode description of the columns ([MS-TDS] COLMETADATA flags, TABNAME, COLINFO): a
+    ''' column of the table is updatable, its primary key is KEY and an AUTOINCREMENT key is a
+    ''' read-only IDENTITY; any other column is an expression.
+    ''' </summary>
+    Private Sub Describe(ByVal table As String, ByVal names As List(Of String), ByVal flags As List(Of UShort), ByVal status As List(Of Byte))
+        Dim pk As New Dictionary(Of String, Boolean)(StringComparer.OrdinalIgnoreCase)
+        Dim autoIncrement As Boolean
+        Using cmd As New SqliteCommand("SELECT sql FROM sqlite_master WHERE name = @t", _db)
+            cmd.Parameters.Add(New SqliteParameter("@t", table))
+            autoIncrement = Convert.ToString(cmd.ExecuteScalar()).ToUpperInvariant().Contains("AUTOINCREMENT")
+        End Using
+        Using cmd As New SqliteCommand("PRAGMA table_info(""" & table.Replace("""", """""") & """)", _db), reader As SqliteDataReader = cmd.ExecuteReader()
+            While reader.Read()
+                pk(reader.GetString(1)) = Convert.ToInt64(reader.GetValue(5)) > 0
+            End While
+        End Using
+        For Each name As String In names
+            Dim isKey As Boolean
+            Dim found As Boolean = pk.TryGetValue(name, isKey)
+            flags.Add(If(isKey AndAlso autoIncrement, &H11US, &H9US))
+            status.Add(If(Not found, CByte(&H4), If(isKey, CByte(&H8), CByte(0))))
+        Next
+    End Sub
+
+    Private Sub SendResult(ByVal reader As SqliteDataReader, Optional ByVal table As String = Nothing)
         Dim n As Integer = reader.FieldCount
         Dim names As New List(Of String), declared As New List(Of String)
         Dim rows As New List(Of Object())
@@ -176,7 +219,10 @@ Friend Class Runner
             End Try
             types.Add(ColumnType(If(decl, ""), rows, i))
         Next
-        _out.ColMetadata(names, types)
+        Dim flags As New List(Of UShort), status As New List(Of Byte)
+        If table IsNot Nothing Then Describe(table, names, flags, status)
+        _out.ColMetadata(names, types, If(table Is Nothing, Nothing, flags))
+        If table IsNot Nothing Then _out.TabName(table) : _out.ColInfo(status)
         For Each row As Object() In rows
             _out.Row(row, types)
         Next

@@ -10,6 +10,8 @@ Friend Class Session
     Private ReadOnly _db As SqliteConnection
     Private _database As String = "MCMG2"
     Private _transactionId As Long = 0
+    ''' <summary>Browse mode, kept between requests like the connection's other SET options.</summary>
+    Private _browse As Boolean
     Private Shared _nextTransactionId As Long = 0
 
     Public Sub New(ByVal client As TcpClient)
@@ -120,13 +122,14 @@ Friend Class Session
         Dim start As Integer = AfterHeaders(p)
         Dim text As String = Encoding.Unicode.GetString(p, start, p.Length - start)
         Dim t As New TokenWriter()
+        Dim run As New Runner(_db, t) With {.Browse = _browse}
         Try
-            Dim run As New Runner(_db, t)
             run.Run(Parser.Parse(text))
         Catch ex As Exception
             t.Error(ErrorNumber(ex), Message(ex))
             t.Done(TokenWriter.DONE_ERROR, 0, 0)
         End Try
+        _browse = run.Browse
         If Not t.HasDone Then t.Done(0, 0, 0)
         t.Send(_stream)
     End Sub
@@ -185,7 +188,7 @@ Friend Class Session
 
     Private Function RunRpc(ByVal procName As String, ByVal params As List(Of RpcParam), ByVal t As TokenWriter) As Boolean
         t.InProc = True
-        Dim run As New Runner(_db, t)
+        Dim run As New Runner(_db, t) With {.Browse = _browse}
         Dim ok As Boolean = True
         Try
             Dim args As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
@@ -219,6 +222,7 @@ Friend Class Session
             ok = False
         End Try
         t.InProc = False
+        _browse = run.Browse
         Return ok
     End Function
 

@@ -59,14 +59,34 @@ Friend Class TokenWriter
         W.Write(1)
     End Sub
 
-    Public Sub ColMetadata(ByVal names As IList(Of String), ByVal types As IList(Of TdsType))
+    ''' <summary>Without flags each column is nullable, updatable unknown (0x09).</summary>
+    Public Sub ColMetadata(ByVal names As IList(Of String), ByVal types As IList(Of TdsType), Optional ByVal flags As IList(Of UShort) = Nothing)
         W.Write(CByte(&H81))
         W.Write(CUShort(names.Count))
         For i As Integer = 0 To names.Count - 1
             W.Write(0UI)
-            W.Write(CUShort(&H9)) ' nullable, updatable unknown
+            W.Write(If(flags Is Nothing, CUShort(&H9), flags(i)))
             types(i).Write(W)
             BVarChar(names(i))
+        Next
+    End Sub
+
+    ''' <summary>TABNAME (0xA4) naming one table in one part.</summary>
+    Public Sub TabName(ByVal table As String)
+        W.Write(CByte(&HA4))
+        W.Write(CUShort(1 + 2 + table.Length * 2))
+        W.Write(CByte(1))
+        UsVarChar(table)
+    End Sub
+
+    ''' <summary>COLINFO (0xA5): per column its number, table 1 (0 for an expression) and status.</summary>
+    Public Sub ColInfo(ByVal status As IList(Of Byte))
+        W.Write(CByte(&HA5))
+        W.Write(CUShort(status.Count * 3))
+        For i As Integer = 0 To status.Count - 1
+            W.Write(CByte(i + 1))
+            W.Write(If(status(i) = &H4, CByte(0), CByte(1)))
+            W.Write(status(i))
         Next
     End Sub
 
