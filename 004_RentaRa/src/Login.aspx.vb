@@ -85,6 +85,8 @@ Public Class Login
             lblMessage.Text = String.Empty
 
             security = New CSecurity(_connectionFilePath)
+            ' The licence check holds for a posted login too: Mono raises the click of the disabled button
+            If Not security.CheckForWebView(lblMessage.Text) Then Return False
 
             If security.LogIn(userName.ToUpper, userPass.ToUpper, userAcctProfile, userCarProfile, auto) Then
                 log.Debug("Valid user password entered")

@@ -13,10 +13,15 @@ Public Class PageTests
 
     <Fact>
     Public Sub LoginRefusesWithoutWebViewLicence()
-        Dim page As String = New Browser(_site.Url).Get("Login.aspx")
+        Dim b As New Browser(_site.Url)
+        Dim page As String = b.Get("Login.aspx")
         Assert.Contains("EMS WebView has NOT been enabled on this EMS System", page)
         Assert.Matches("<input type=""text"" name=""txtUserName"" disabled=""disabled""", page)
         Assert.Matches("name=""btnLogin""[^>]*disabled=""disabled""", page)
+        ' the page's form posted with the disabled fields and button filled in is refused as well
+        page = b.Post("Login.aspx", "txtUserName", "ADMIN", "txtPassword", "admin", "btnLogin", "Login")
+        Assert.Contains("EMS WebView has NOT been enabled on this EMS System", page)
+        Assert.Null(b.Cookies.GetCookies(New Uri(_site.Url))(".RENTARAAUTH"))
     End Sub
 
     <Fact>
