@@ -68,10 +68,11 @@ Public Class DefaultPageTests
     <Fact>
     Public Sub AddressBookSearchAddEditDelete()
         Dim b As Browser = Open("ADMIN", "admin")
-        ' search: one match is loaded with its attention
-        Dim page As String = Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
-        Assert.Equal("Beacon Hardware", Value(page, "txtAddBookName"))
-        Assert.Contains(">FRONT DESK</option>", page)
+        ' search: one match is loaded with its attention, into the ship-to as well
+        Dim page As String = Click(b, "btnAddBookSearch", "txtFindAddBook", "C1001", "ddlAddBookMatchBy", "2")
+        Assert.Equal("Acme Supply", Value(page, "txtAddBookName"))
+        Assert.Equal("Springfield 62701", Value(page, "txtShipToCity") & " " & Value(page, "txtShipToZipCode"))
+        Assert.Contains(">RECEIVING</option>", page)
         ' add: a new ship-to with an attention (through the popup) and its e-mail
         Click(b, "btnAddNewAddBook")
         page = Click(b, "btnAddAttn", "txtAddBookNumber", "T900", "txtAddBookName", "Test Depot", "txtAddBookAdd1", "1 Dock Way",
