@@ -613,14 +613,14 @@
         <asp:Panel ID="pnlAddValidation" runat="server" CssClass="popup">
             <asp:UpdatePanel ID="upnlAddValidation" runat="server" UpdateMode="Conditional">
             <ContentTemplate>
+                <asp:Label ID="Label7" runat="server" Text="Address Validation" CssClass="sectionHeader" /><br />
+                <asp:Label ID="Label8" runat="server" Text="Validated address:" />
+                <asp:Literal ID="ltlCleanAddress" runat="server" /><br />
+                <asp:Label ID="Label9" runat="server" Text="Address as entered:" />
+                <asp:Literal ID="ltlDirtyAddress" runat="server" /><br />
+                <asp:Label ID="Label10" runat="server" Text="Accept:" />
+                <asp:Button ID="btnAcceptClean" runat="server" Text="Accept Validated" CssClass="button" />
                 <asp:Panel ID="pnlAVError" runat="server">
-                    <asp:Label ID="Label7" runat="server" Text="Address Validation" CssClass="sectionHeader" /><br />
-                    <asp:Label ID="Label8" runat="server" Text="Validated address:" />
-                    <asp:Literal ID="ltlCleanAddress" runat="server" /><br />
-                    <asp:Label ID="Label9" runat="server" Text="Address as entered:" />
-                    <asp:Literal ID="ltlDirtyAddress" runat="server" /><br />
-                    <asp:Label ID="Label10" runat="server" Text="Accept:" />
-                    <asp:Button ID="btnAcceptClean" runat="server" Text="Accept Validated" CssClass="button" />
                     <asp:Label ID="Label11" runat="server" Text="or" />
                     <asp:Button ID="btnAcceptDirty" runat="server" Text="Keep As Entered" CssClass="button" />
                 </asp:Panel>

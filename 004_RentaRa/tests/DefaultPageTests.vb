@@ -39,6 +39,16 @@ Public Class DefaultPageTests
         Return If(m.Success, m.Groups(1).Value, "")
     End Function
 
+    ' Runs a statement on the site's database as the shipping station or the EMS system writes it (@now: the time)
+    Private Sub Execute(ByVal sql As String)
+        Dim ini As String = File.ReadAllText(Path.Combine(_site.Site, "App_Data", "Connection", "MCMG2.INI"))
+        Using conn As New Data.SqlClient.SqlConnection(ini.Substring(ini.IndexOf("User ID"))), cmd As New Data.SqlClient.SqlCommand(sql, conn)
+            conn.Open()
+            cmd.Parameters.AddWithValue("@now", Date.Now)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     ' A local SMTP sink on 127.0.0.1 for one client: answers its commands and keeps the message it was sent
     Private Shared Function SmtpSink(ByRef port As Integer) As Threading.Tasks.Task(Of String)
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -90,7 +100,8 @@ Public Class DefaultPageTests
         page = Click(b, "btnAddBookSearch", "txtFindAddBook", "T900", "ddlAddBookMatchBy", "2")
         Assert.Equal("TEST DEPOT EAST", Value(page, "txtAddBookName").ToUpper())
         Assert.Equal("jo@dock.example", Value(page, "txtAddBookAttnEmail1"))
-        ' address validation through the popup
+        ' address validation through the popup (the EMS system set to StreetRite on the SQL path)
+        Execute("UPDATE AVOptions_T SET AV_Options_IN = 2")
         b = Open("ADMIN", "admin", avLevel:=1)
         Click(b, "btnAddBookSearch", "txtFindAddBook", "T900", "ddlAddBookMatchBy", "2")
         page = Click(b, "btnValidate", "txtAddBookZipCode", "6270")
@@ -98,6 +109,11 @@ Public Class DefaultPageTests
         Assert.Contains("UNABLE TO VALIDATE", page)
         page = Click(b, "btnAcceptDirty")
         Assert.Contains("window.__act['mpeAddValidation']; if (false)", page)
+        ' a validated address: the popup shows it with ACCEPT, which fills it in
+        page = Click(b, "btnValidate", "txtAddBookZipCode", "62701", "txtAddBookAdd1", "17 north lake st.")
+        Assert.Contains("17 NORTH LAKE ST <br />", page)
+        Assert.Contains("value=""ACCEPT""", page)
+        Assert.Equal("17 NORTH LAKE ST", Value(Click(b, "btnAcceptClean"), "txtAddBookAdd1"))
         ' delete
         Click(b, "btnDelete")
         page = Click(b, "btnAddBookSearch", "txtFindAddBook", "T900", "ddlAddBookMatchBy", "2")
@@ -174,16 +190,9 @@ Public Class DefaultPageTests
     <Fact>
     Public Sub InquiryFindsDetailsReprintsAndTracks()
         ' a shipped USPS package (as the shipping station records it) with its tracking number
-        Dim ini As String = File.ReadAllText(Path.Combine(_site.Site, "App_Data", "Connection", "MCMG2.INI"))
-        Using conn As New Data.SqlClient.SqlConnection(ini.Substring(ini.IndexOf("User ID")))
-            conn.Open()
-            Using cmd As New Data.SqlClient.SqlCommand("INSERT INTO Transaction_Main_T (Carrier_ID, CarrierNumberID_IN, NumberOfPieces_IN, Ounces_FL, Total_Charges_MN, System_Date_Time_DT, Manifest_Date_Time_DT, Tracking_Number_VC, Machine_Operator_VC, " &
+        Execute("INSERT INTO Transaction_Main_T (Carrier_ID, CarrierNumberID_IN, NumberOfPieces_IN, Ounces_FL, Total_Charges_MN, System_Date_Time_DT, Manifest_Date_Time_DT, Tracking_Number_VC, Machine_Operator_VC, " &
                 "Package_Number_VC, RTS_ID_VC, RTS_Create_Date_VC, Ship_To_Name_VC, Ship_To_Attention_Name_VC, Ship_To_Address_1_VC, Ship_To_Address_2_VC, Ship_To_Address_3_VC, Ship_To_City_VC, Ship_To_State_VC, Ship_To_Zip_Code_VC, Ship_To_Country_VC) " &
-                "VALUES (2051, 1, 1, 16, 9.55, @now, @now, '9405511899223197428490', 'ADMIN', '1', 'RTS7', '', 'Beacon Hardware', 'FRONT DESK', '9 Elm Rd', '', '', 'Beverly Hills', 'CA', '90210', 'US')", conn)
-                cmd.Parameters.AddWithValue("@now", Date.Now)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+                "VALUES (2051, 1, 1, 16, 9.55, @now, @now, '9405511899223197428490', 'ADMIN', '1', 'RTS7', '', 'Beacon Hardware', 'FRONT DESK', '9 Elm Rd', '', '', 'Beverly Hills', 'CA', '90210', 'US')")
         Dim b As Browser = Open("ADMIN", "admin")
         Dim today As String = Date.Today.ToString("MM/dd/yyyy")
         Dim page As String = Change(b, "ddlInquirySearchType", "ddlInquirySearchType", "1")
