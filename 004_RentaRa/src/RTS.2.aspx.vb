@@ -359,7 +359,7 @@ Partial Public Class _Default
 
             ' With Monday as the first day, Weekday gives Monday = 1 … Saturday = 6, which equals
             ' DayOfWeek.Saturday (6).
-            If Weekday(dtShipDate, FirstDayOfWeek.Monday) = DayOfWeek.Saturday Then
+            If Weekday(dtShipDate, Microsoft.VisualBasic.FirstDayOfWeek.Monday) = DayOfWeek.Saturday Then
                 Return True
             Else
                 Return False

@@ -148,10 +148,12 @@ Public Class DefaultPageTests
         page = Change(b, "chkReturnReceipt", "chkReturnReceipt", "on")
         Assert.NotEqual("", Value(page, "txtSpecialServices"))
         Assert.Contains("window.open('http://127.0.0.1/forms/generateCertified_NP.aspx?UserID=certuser", Click(b, "btnPrintCertForm"))
-        ' the best-way calendar: a day's class picked as ProcessCalendarSelection posts it
-        page = Click(b, "btnBestWay")
+        ' the best-way calendar, 4 lb shipped on a Tuesday: UPS 3 Day Select arrives on the Friday, no Saturday delivery;
+        ' a day's class picked as ProcessCalendarSelection posts it
+        page = Click(b, "btnBestWay", "txtLbs", "4", "txtShipDate", Date.Today.AddDays((9 - CInt(Date.Today.DayOfWeek)) Mod 7).ToString("MM/dd/yyyy"))
         Assert.Contains("window.__act['mpeCalendar']; if (true)", page)
         Assert.Contains("SHIP DATE", page)
+        Assert.Matches(">UPS UPS 3DS</td>(<td[^>]*>[^<]*</td>){9}<td[^>]*>0</td>", page)
         Dim pick As Match = Regex.Match(page, "ProcessCalendarSelection[^>]*>\s*<td[^>]*>USPS [^<]*</td>(?:<td[^>]*>[^<]*</td>){8}<td[^>]*>(\d+)</td>")
         Assert.True(pick.Success)
         page = b.Post("Default.aspx", "__EVENTTARGET", "ddlCarriers", "__EVENTARGUMENT", "AutoSelect," & pick.Groups(1).Value, "ddlCarriers", "1")
