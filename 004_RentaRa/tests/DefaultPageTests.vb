@@ -49,6 +49,14 @@ Public Class DefaultPageTests
         End Using
     End Sub
 
+    ' Submits a 1 lb request to the address book's C1002 by USPS in the given class
+    Private Shared Function Submit(ByVal b As Browser, ByVal classId As String) As String
+        Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
+        Change(b, "txtLbs", "rblShipType", "0", "txtLbs", "1")
+        Change(b, "ddlCarriers", "ddlCarriers", "1")
+        Return Click(b, "btnSubmit", "ddlClasses", classId, "hdnWidth", "1024", "hdnHeight", "768")
+    End Function
+
     ' A local SMTP sink on 127.0.0.1 for one client: answers its commands and keeps the message it was sent
     Private Shared Function SmtpSink(ByRef port As Integer) As Threading.Tasks.Task(Of String)
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -181,12 +189,7 @@ Public Class DefaultPageTests
         Dim b As Browser = Open("JSMITH", "ship")
         Dim page As String = Click(b, "btnSubmit", "rblShipType", "0", "hdnWidth", "1024", "hdnHeight", "768")
         Assert.Equal("Please complete ALL required sections", Text(page, "lblSubmitMessage"))
-        b = Open("JSMITH", "ship", 0)
-        Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
-        Change(b, "txtLbs", "rblShipType", "0", "txtLbs", "1")
-        Change(b, "ddlCarriers", "ddlCarriers", "1")
-        page = Click(b, "btnSubmit", "ddlClasses", "2051", "hdnWidth", "1024", "hdnHeight", "768")
-        Assert.StartsWith("The item can NOT be recorded!", Text(page, "lblSubmitMessage"))
+        Assert.StartsWith("The item can NOT be recorded!", Text(Submit(Open("JSMITH", "ship", 0), "2051"), "lblSubmitMessage"))
     End Sub
 
     <Fact>
@@ -204,19 +207,22 @@ Public Class DefaultPageTests
         Assert.Matches("window.open\('https://tools.usps.com/[^']*9405511899223197428490'\);", page)
         page = Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768")
         Assert.Contains("RTSForm.aspx?inquiry=true", page)
-        ' a request submitted in auto mode writes its XML file and waits as pending
+        ' two requests submitted on the page, then one in auto mode: it writes its XML file
+        Dim first As String = Text(Submit(b, "2051"), "lblID"), second As String = Text(Submit(b, "2051"), "lblID")
         b.Get("TestAuto.aspx")
         b.Get("Default.aspx")
-        Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
-        Change(b, "txtLbs", "rblShipType", "0", "txtLbs", "1")
-        Change(b, "ddlCarriers", "ddlCarriers", "1")
-        page = Click(b, "btnSubmit", "ddlClasses", "2051", "hdnWidth", "1024", "hdnHeight", "768")
+        page = Submit(b, "2160")
         Assert.Contains("window.close();", page)
         Dim written As String = Assert.Single(Directory.GetFiles(Path.Combine(_site.Site, "XML"), "ADMIN_RTS*.xml"))
-        Dim id As String = Path.GetFileNameWithoutExtension(written).Substring(6)
-        Assert.Contains("<RTS ID=""" & id.Substring(3) & """>", File.ReadAllText(written))
+        Dim auto As String = Path.GetFileNameWithoutExtension(written).Substring(6)
+        Assert.Contains("<RTS ID=""" & auto.Substring(3) & """>", File.ReadAllText(written))
+        ' all three wait as pending: listed (as counted) newest first, and the first is reprinted
         page = Click(b, "btnInquirySearch", "ddlInquirySearchType", "0", "txtInquiryFromDate", today, "txtInquiryToDate", today)
-        Assert.Equal(id, Value(page, "txtInqRTSId"))
+        Assert.Matches(New Regex(String.Format("<td>{0}</td>.*<td>{1}</td>.*<td>{2}</td>", auto.Substring(3), second.Substring(3), first.Substring(3)), RegexOptions.Singleline), page)
+        b.Post("Default.aspx", "__EVENTTARGET", "grdInquiry", "__EVENTARGUMENT", "Select$2")
+        Assert.Equal(first, Value(b.Page, "txtInqRTSId"))
+        Assert.Contains("RTSForm.aspx?inquiry=true", Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768"))
+        Assert.Contains(first, b.Get("RTSForm.aspx?inquiry=true"))
     End Sub
 
     <Fact>
