@@ -271,11 +271,11 @@ Partial Public Class _Default
                         em.EmailFilePath = _emailFilePath
 
                         'load RTS related variables
-                        em.RTS_ID = Session("RTSID")
+                        em.RTS_ID = "RTS" & CStr(rts.Main_ID)
                         em.RTS_SubmitTime = rts.Main_SystemDateTime
                         em.RTS_MachineOperator = rts.Strings_MachineOperator
                         em.RTS_ShipDate = rts.Main_ManifestDateTime
-                        em.RTS_CarrierClass = Session("Carrier")
+                        em.RTS_CarrierClass = If(ddlCarriers.SelectedIndex = 0 Or ddlClasses.SelectedIndex = 0, "Not Selected", ddlClasses.SelectedItem.Text)
                         em.RTS_Notes = rts.TransactionNotes
 
                         ' BeginInvoke is given no callback, so this page neither waits for the

@@ -49,6 +49,14 @@ Public Class DefaultPageTests
         End Using
     End Sub
 
+    ' The site's settings with the request e-mail turned on, to 127.0.0.1:port
+    Private Function MailTo(ByVal port As Integer) As AlvoTor.CConfig
+        Dim cfg As New AlvoTor.CConfig(Path.Combine(_site.Site, "App_Data", "Config", "RentaRaConfig.xml"))
+        cfg.SendEmail = True : cfg.EmailOnDemandOption = False : cfg.SMTPHost = "127.0.0.1" : cfg.SMTPPort = port
+        cfg.FromEmailAddress = "webview@example.com" : cfg.ToEmailAddress = "shipping@example.com"
+        Return cfg
+    End Function
+
     ' Submits a 1 lb request to the address book's C1002 by USPS in the given class
     Private Shared Function Submit(ByVal b As Browser, ByVal classId As String) As String
         Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
@@ -132,9 +140,7 @@ Public Class DefaultPageTests
     Public Sub RequestToShipRateAndSubmit()
         Dim port As Integer
         Dim sent As Threading.Tasks.Task(Of String) = SmtpSink(port)
-        Dim cfg As New AlvoTor.CConfig(Path.Combine(_site.Site, "App_Data", "Config", "RentaRaConfig.xml"))
-        cfg.SendEmail = True : cfg.EmailOnDemandOption = False : cfg.SMTPHost = "127.0.0.1" : cfg.SMTPPort = port
-        cfg.FromEmailAddress = "webview@example.com" : cfg.ToEmailAddress = "shipping@example.com"
+        Dim cfg As AlvoTor.CConfig = MailTo(port)
         cfg.USPSCertifiedForms = True : cfg.USPSCertifiedFormsURL = "127.0.0.1/forms" : cfg.USPSCertifiedFormsLoginId = "certuser"
         Assert.True(cfg.UpdateConfigFile())
         Dim b As Browser = Open("ADMIN", "admin")
@@ -207,8 +213,11 @@ Public Class DefaultPageTests
         Assert.Matches("window.open\('https://tools.usps.com/[^']*9405511899223197428490'\);", page)
         page = Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768")
         Assert.Contains("RTSForm.aspx?inquiry=true", page)
-        ' two requests submitted on the page, then one in auto mode: it writes its XML file
+        ' two requests submitted on the page, then one in auto mode: it writes its XML file and e-mails its own ID and class
         Dim first As String = Text(Submit(b, "2051"), "lblID"), second As String = Text(Submit(b, "2051"), "lblID")
+        Dim port As Integer
+        Dim sent As Threading.Tasks.Task(Of String) = SmtpSink(port)
+        Assert.True(MailTo(port).UpdateConfigFile())
         b.Get("TestAuto.aspx")
         b.Get("Default.aspx")
         page = Submit(b, "2160")
@@ -216,6 +225,9 @@ Public Class DefaultPageTests
         Dim written As String = Assert.Single(Directory.GetFiles(Path.Combine(_site.Site, "XML"), "ADMIN_RTS*.xml"))
         Dim auto As String = Path.GetFileNameWithoutExtension(written).Substring(6)
         Assert.Contains("<RTS ID=""" & auto.Substring(3) & """>", File.ReadAllText(written))
+        Assert.True(sent.Wait(15000))
+        Assert.Contains("RTS ID: " & auto, sent.Result)
+        Assert.Contains("Class: USPS Express Mail", sent.Result)
         ' all three wait as pending: listed (as counted) newest first, and the first is reprinted
         page = Click(b, "btnInquirySearch", "ddlInquirySearchType", "0", "txtInquiryFromDate", today, "txtInquiryToDate", today)
         Assert.Matches(New Regex(String.Format("<td>{0}</td>.*<td>{1}</td>.*<td>{2}</td>", auto.Substring(3), second.Substring(3), first.Substring(3)), RegexOptions.Singleline), page)
