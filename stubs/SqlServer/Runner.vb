@@ -200,7 +200,7 @@ Friend Class Runner
 
     Private Sub SendResult(ByVal reader As SqliteDataReader, Optional ByVal table As String = Nothing)
         Dim n As Integer = reader.FieldCount
-        Dim names As New List(Of String), declared As New List(Of String)
+        Dim names As New List(Of String)
         Dim rows As New List(Of Object())
         While reader.Read()
             Dim row(n - 1) As Object
@@ -219,10 +219,14 @@ Friend Class Runner
             End Try
             types.Add(ColumnType(If(decl, ""), rows, i))
         Next
-        Dim flags As New List(Of UShort), status As New List(Of Byte)
-        If table IsNot Nothing Then Describe(table, names, flags, status)
-        _out.ColMetadata(names, types, If(table Is Nothing, Nothing, flags))
-        If table IsNot Nothing Then _out.TabName(table) : _out.ColInfo(status)
+        If table Is Nothing Then
+            _out.ColMetadata(names, types)
+        Else
+            Dim flags As New List(Of UShort), status As New List(Of Byte)
+            Describe(table, names, flags, status)
+            _out.ColMetadata(names, types, flags)
+            _out.TabName(table) : _out.ColInfo(status)
+        End If
         For Each row As Object() In rows
             _out.Row(row, types)
         Next
