@@ -275,7 +275,7 @@ Partial Public Class _Default
                         em.RTS_SubmitTime = rts.Main_SystemDateTime
                         em.RTS_MachineOperator = rts.Strings_MachineOperator
                         em.RTS_ShipDate = rts.Main_ManifestDateTime
-                        em.RTS_CarrierClass = If(ddlCarriers.SelectedIndex = 0 Or ddlClasses.SelectedIndex = 0, "Not Selected", ddlClasses.SelectedItem.Text)
+                        em.RTS_CarrierClass = SelectedCarrierClass()
                         em.RTS_Notes = rts.TransactionNotes
 
                         ' BeginInvoke is given no callback, so this page neither waits for the
@@ -384,6 +384,15 @@ Partial Public Class _Default
             mm = Nothing
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The class as the RTS form and the e-mail show it: "Not Selected" if either the carrier or
+    ''' the class is unchosen, otherwise only the class text.
+    ''' </summary>
+    Private Function SelectedCarrierClass() As String
+        If ddlCarriers.SelectedIndex = 0 Or ddlClasses.SelectedIndex = 0 Then Return "Not Selected"
+        Return ddlClasses.SelectedItem.Text
+    End Function
 
     ''' <summary>
     ''' Placeholders are replaced with plain, case-sensitive matching. Missing Session values become
@@ -495,13 +504,7 @@ Partial Public Class _Default
                 Session("ShipToCity") = .ShipTo_City
                 Session("ShipToState") = .ShipTo_State
                 Session("ShipToZIP") = .ShipTo_ZipCode
-                ' If either the carrier or the class is unchosen, "Not Selected" is stored;
-                ' otherwise only the class text is stored.
-                If ddlCarriers.SelectedIndex = 0 Or ddlClasses.SelectedIndex = 0 Then
-                    Session("Carrier") = "Not Selected"
-                Else
-                    Session("Carrier") = ddlClasses.SelectedItem.Text
-                End If
+                Session("Carrier") = SelectedCarrierClass()
                 Session("Notes") = .TransactionNotes
             End With
 
