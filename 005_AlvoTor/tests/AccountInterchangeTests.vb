@@ -17,26 +17,22 @@ Public Class AccountInterchangeTests
         Web.HttpContext.Current = New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
     End Sub
 
-    Private Shared Function Column(ByVal ds As DataSet, ByVal name As String) As String()
-        Return ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(name))).ToArray()
-    End Function
-
     <Fact>
     Public Sub SearchesAccountsThroughTheInterchange()
         Db.Mcmg2("UPDATE G2_Global_Options_T SET Account_Db_Interchange_BT = 1")
         Dim data As New CData(IniPath)
         Dim ds = data.SearchAccounts("Acme", 1, 0, 1, False, "JSMITH", "", 0, 10)
-        Assert.Equal({"A100", "A101"}, Column(ds, "Number"))
-        Assert.Equal({"ACME SUPPLY", "ACME WEST"}, Column(ds, "Name"))
+        Assert.Equal({"A100", "A101"}, DatabaseTest.Column(ds, "Number"))
+        Assert.Equal({"ACME SUPPLY", "ACME WEST"}, DatabaseTest.Column(ds, "Name"))
         Assert.Equal(2, data.GetAccountSearchResultsCount("Acme", 1, 0, 1, False, "JSMITH"))
-        Assert.Equal({"A100"}, Column(data.SearchAccounts("A1", 0, 1, 1, False, "JSMITH", "Number DESC", 1, 1), "Number"))
+        Assert.Equal({"A100"}, DatabaseTest.Column(data.SearchAccounts("A1", 0, 1, 1, False, "JSMITH", "Number DESC", 1, 1), "Number"))
         Assert.Null(data.SearchAccounts("Z9", 0, 1, 1, False, "JSMITH", "", 0, 10))
 
         ' with the user's account profile, only its accounts; % and _ typed by the user match themselves
         Db.Outside("INSERT INTO accounts VALUES ('C_7', 'Cargo Seven', 'A'), ('CX7', 'Cargo X', 'A')")
         Db.Mcmg2("INSERT INTO Profile_Account_T (Profile_ID, Acct_Number_VC, Acct_Name_VC) VALUES (1, 'A101', 'Acme West'), (1, 'C_7', 'Cargo Seven'), (1, 'CX7', 'Cargo X')")
-        Assert.Equal({"A101"}, Column(data.SearchAccounts("A1", 0, 1, 1, True, "JSMITH", "", 0, 10), "Number"))
-        Assert.Equal({"C_7"}, Column(data.SearchAccounts("C_", 0, 0, 1, True, "JSMITH", "", 0, 10), "Number"))
+        Assert.Equal({"A101"}, DatabaseTest.Column(data.SearchAccounts("A1", 0, 1, 1, True, "JSMITH", "", 0, 10), "Number"))
+        Assert.Equal({"C_7"}, DatabaseTest.Column(data.SearchAccounts("C_", 0, 0, 1, True, "JSMITH", "", 0, 10), "Number"))
         Assert.Null(data.SearchAccounts("B2", 0, 1, 1, True, "JSMITH", "", 0, 10))
     End Sub
 End Class

@@ -12,6 +12,20 @@ Public MustInherit Class DatabaseTest
     Protected Sub New(ByVal db As SqlServerFixture)
         Me.Db = db
     End Sub
+
+    ''' <summary>A request with the session Login sets, for the code that reads the shipper from it.</summary>
+    Protected Shared Sub UseShipperSession()
+        Dim context As New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
+        Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, New Web.SessionState.HttpSessionStateContainer("s1",
+            New Web.SessionState.SessionStateItemCollection(), New Web.HttpStaticObjectsCollection(), 20, True, Web.HttpCookieMode.UseCookies, Web.SessionState.SessionStateMode.InProc, False))
+        context.Session("ShipperId") = "0"
+        Web.HttpContext.Current = context
+    End Sub
+
+    ''' <summary>A column of a search's first table, as text.</summary>
+    Friend Shared Function Column(ByVal ds As DataSet, ByVal name As String) As String()
+        Return ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(name))).ToArray()
+    End Function
 End Class
 
 Public Class SecurityDatabaseTests
@@ -215,10 +229,6 @@ Public Class SearchDatabaseTests
         Web.HttpContext.Current = New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
     End Sub
 
-    Private Shared Function Column(ByVal ds As DataSet, ByVal name As String) As String()
-        Return ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(name))).ToArray()
-    End Function
-
     <Fact>
     Public Sub SearchesAccountsWithPagingAndCounts()
         Dim data As New CData(Db.IniFile)
@@ -262,11 +272,7 @@ Public Class CarrierDatabaseTests
     Public Sub New(ByVal db As SqlServerFixture)
         MyBase.New(db)
         ' the class filters read the shipper from the session that Login sets
-        Dim context As New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
-        Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, New Web.SessionState.HttpSessionStateContainer("s1",
-            New Web.SessionState.SessionStateItemCollection(), New Web.HttpStaticObjectsCollection(), 20, True, Web.HttpCookieMode.UseCookies, Web.SessionState.SessionStateMode.InProc, False))
-        context.Session("ShipperId") = "0"
-        Web.HttpContext.Current = context
+        UseShipperSession()
     End Sub
 
     Private Shared Function Rows(ByVal reader As IDataReader, ByVal column As String) As String()

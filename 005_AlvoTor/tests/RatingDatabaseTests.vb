@@ -11,11 +11,7 @@ Public Class RatingDatabaseTests
     Public Sub New(ByVal db As SqlServerFixture)
         MyBase.New(db)
         ' the rate tables are chosen by the shipper of the session that Login sets
-        Dim context As New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
-        Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, New Web.SessionState.HttpSessionStateContainer("s1",
-            New Web.SessionState.SessionStateItemCollection(), New Web.HttpStaticObjectsCollection(), 20, True, Web.HttpCookieMode.UseCookies, Web.SessionState.SessionStateMode.InProc, False))
-        context.Session("ShipperId") = "0"
-        Web.HttpContext.Current = context
+        UseShipperSession()
     End Sub
 
     Private Function Carrier(ByVal toZip As String, ByVal residential As Boolean) As CCarrier
