@@ -57,10 +57,11 @@ Public Class DefaultPageTests
         Return cfg
     End Function
 
-    ' Submits a 1 lb request to the address book's C1002 by USPS in the given class
-    Private Shared Function Submit(ByVal b As Browser, ByVal classId As String) As String
+    ' Submits a 1 lb request to the address book's C1002 by USPS in the given class, or with no carrier chosen
+    Private Shared Function Submit(ByVal b As Browser, Optional ByVal classId As String = Nothing) As String
         Click(b, "btnAddBookSearch", "txtFindAddBook", "C1002", "ddlAddBookMatchBy", "2")
         Change(b, "txtLbs", "rblShipType", "0", "txtLbs", "1")
+        If classId Is Nothing Then Return Click(b, "btnSubmit", "hdnWidth", "1024", "hdnHeight", "768")
         Change(b, "ddlCarriers", "ddlCarriers", "1")
         Return Click(b, "btnSubmit", "ddlClasses", classId, "hdnWidth", "1024", "hdnHeight", "768")
     End Function
@@ -213,8 +214,8 @@ Public Class DefaultPageTests
         Assert.Matches("window.open\('https://tools.usps.com/[^']*9405511899223197428490'\);", page)
         page = Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768")
         Assert.Contains("RTSForm.aspx?inquiry=true", page)
-        ' two requests submitted on the page, then one in auto mode: it writes its XML file and e-mails its own ID and class
-        Dim first As String = Text(Submit(b, "2051"), "lblID"), second As String = Text(Submit(b, "2051"), "lblID")
+        ' two requests submitted on the page (the first with no carrier: it takes the default class), then one in auto mode: it writes its XML file and e-mails its own ID and class
+        Dim first As String = Text(Submit(b), "lblID"), second As String = Text(Submit(b, "2051"), "lblID")
         Dim port As Integer
         Dim sent As Threading.Tasks.Task(Of String) = SmtpSink(port)
         Assert.True(MailTo(port).UpdateConfigFile())
@@ -233,6 +234,7 @@ Public Class DefaultPageTests
         Assert.Matches(New Regex(String.Format("<td>{0}</td>.*<td>{1}</td>.*<td>{2}</td>", auto.Substring(3), second.Substring(3), first.Substring(3)), RegexOptions.Singleline), page)
         b.Post("Default.aspx", "__EVENTTARGET", "grdInquiry", "__EVENTARGUMENT", "Select$2")
         Assert.Equal(first, Value(b.Page, "txtInqRTSId"))
+        Assert.Equal("Not Selected", Value(b.Page, "txtInqService"))
         Assert.Contains("RTSForm.aspx?inquiry=true", Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768"))
         Assert.Contains(first, b.Get("RTSForm.aspx?inquiry=true"))
     End Sub

@@ -1,5 +1,6 @@
 -- The classes of service, under AlvoTor's class IDs (UPS 0-99, FedEx 1000-1002 and 3000-3033,
--- USPS 2000-2600); all are offered by WebView (BestWay_BT = 1). FuelSurcharge_FL is in percent.
+-- USPS 2000-2600); WebView offers those with BestWay_BT = 1. FuelSurcharge_FL is in percent.
+-- 2000 and 2534 are the default domestic and international classes a request takes when no carrier is chosen.
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (0, 'UPS', 'Ground', 1, 5.5);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (1, 'UPS', 'Next Day Air', 1, 5.5);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (3, 'UPS', '2nd Day Air', 1, 5.5);
@@ -7,9 +8,11 @@ INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSu
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (11, 'UPS', '3 Day Select', 1, 5.5);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (1000, 'FedEx', 'Ground', 1, 6);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (1001, 'FedEx', 'Home Delivery', 1, 6);
+INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2000, 'USPS', 'First-Class Letter', 0, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2004, 'USPS', 'First-Class Mail', 1, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2051, 'USPS', 'Priority Mail', 1, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2160, 'USPS', 'Express Mail', 1, 0);
+INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2534, 'USPS', 'First-Class Intl Letter', 0, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2580, 'USPS', 'Express Mail International', 1, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (2584, 'USPS', 'Priority Mail International', 1, 0);
 INSERT INTO Carrier_Data_T (Carrier_ID, Carrier_VC, Class_VC, BestWay_BT, FuelSurcharge_FL) VALUES (3000, 'FedEx', '2Day', 1, 6);
