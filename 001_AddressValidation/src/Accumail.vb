@@ -266,12 +266,13 @@ Public Class Accumail
                     City = UCase(.GetField("CITY"))
                     State = UCase(.GetField("STATE"))
                     ' ZIP "12345" and PLUS4 "6789" give "12345-6789"; an empty PLUS4 gives
-                    ' "12345-". Plus4 itself is not updated.
-                    ZipCode = UCase(.GetField("ZIP") & "-" & .GetField("PLUS4"))
+                    ' "12345". Plus4 itself is not updated.
+                    ZipCode = UCase(.GetField("ZIP"))
+                    If .GetField("PLUS4") <> "" Then ZipCode = ZipCode & "-" & UCase(.GetField("PLUS4"))
 
-                    'Only when using DPV
-                    If Me._enableDPV Then
-                        ' The Boolean is stored as the text "True" or "False". With DPV off, RDI
+                    'Only when using RDI
+                    If Me._enableRDI Then
+                        ' The Boolean is stored as the text "True" or "False". With RDI off, RDI
                         ' keeps the value from an earlier call.
                         _residentialIndicator = (.GetField("RDI") = "Y")
                     End If

@@ -89,6 +89,11 @@ namespace AddressValidationClient.Tests
                 Assert.Equal("3M", w.Corrections);
                 Assert.Equal(accumail ? "True" : null, w.RDI);
 
+                // a street with no house number gets no plus-4, so the ZIP stands alone
+                Put(w, "", "Main Street", "", "Springfield", "IL", "62701");
+                Assert.True(w.Validate(), w.ServerError);
+                Assert.Equal("62701", w.ZipCode);
+
                 Put(w, "", "", "", "Springfield", "IL", "62701");
                 Assert.False(w.Validate());
                 Assert.Equal("6", w.ErrorCode);
