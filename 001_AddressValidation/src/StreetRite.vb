@@ -167,6 +167,7 @@ Public Class StreetRite
     ''' was an error the error code will be returned via the ErrorCode property.</remarks>
     Public Function Validate() As Boolean
         Try
+            _serverError = Nothing
             LogIt()
             With _streetRite
                 ' The same object is reused across calls, so its buffers are cleared before this
@@ -182,20 +183,20 @@ Public Class StreetRite
                 .SetField("ZIP", ZipCode)
                 .SetField("PLUS4", Plus4)
 
-                ' On success every field is replaced by the upper-cased result, even when mixed
+                ' On success every field is replaced by the result, upper-cased unless mixed
                 ' case is on. Address3 is not sent and keeps its input value.
                 If (.Lookup()) Then
-                    _companyName = UCase(.GetField("COMPANY"))
-                    _streetAddress1 = UCase(.GetField("STREET"))
-                    _streetAddress2 = UCase(.GetField("STREET2"))
+                    _companyName = If(_useMixedcase, .GetField("COMPANY"), UCase(.GetField("COMPANY")))
+                    _streetAddress1 = If(_useMixedcase, .GetField("STREET"), UCase(.GetField("STREET")))
+                    _streetAddress2 = If(_useMixedcase, .GetField("STREET2"), UCase(.GetField("STREET2")))
                     _streetAddress3 = Address3
-                    _cityName = UCase(.GetField("CITY"))
-                    _stateName = UCase(.GetField("STATE"))
-                    ' ZipCode becomes ZIP and PLUS4 joined by a hyphen, and _zipPlus4 is left
-                    ' unchanged. For example, "12345" and "6789" give "12345-6789", and an empty
-                    ' PLUS4 gives "12345-". Validating the same instance again therefore sends the
-                    ' hyphenated ZIP.
-                    _zipCode = UCase(.GetField("ZIP") & "-" & .GetField("PLUS4"))
+                    _cityName = If(_useMixedcase, .GetField("CITY"), UCase(.GetField("CITY")))
+                    _stateName = If(_useMixedcase, .GetField("STATE"), UCase(.GetField("STATE")))
+                    ' ZipCode becomes ZIP, joined by a hyphen to PLUS4 when there is one, and
+                    ' Plus4 becomes PLUS4.
+                    _zipCode = UCase(.GetField("ZIP"))
+                    If .GetField("PLUS4") <> "" Then _zipCode = _zipCode & "-" & UCase(.GetField("PLUS4"))
+                    _zipPlus4 = UCase(.GetField("PLUS4"))
                     _correctionCodes = Trim(.GetField("Corrections"))
                     _errorCode = .GetField("ERRORCODE")
                 Else
@@ -207,8 +208,7 @@ Public Class StreetRite
             End With
             Return True
         Catch ex As Exception
-            ' ServerError is only written here. After a later successful call it still holds this
-            ' message.
+            ' ServerError holds this message until the next call to Validate clears it.
             _serverError = ex.Message
             Return False
         End Try
