@@ -107,7 +107,7 @@ Imports Microsoft.VisualBasic
                     Dim oWrite As System.IO.StreamWriter
                     oWrite = New System.IO.StreamWriter(desktopPath)
                     oWrite.WriteLine("[InternetShortcut]")
-                    oWrite.WriteLine("URL=localhost/EMSWebView/Login.aspx")
+                    oWrite.WriteLine("URL=http://localhost/EMSWebView/Login.aspx")
                     oWrite.Close()
                     oWrite = Nothing
                 End If
