@@ -1228,7 +1228,7 @@ Partial Public Class Config
     ''' CSS applies again.
     ''' </summary>
     Private Sub RemoveInvalidDataStyle(ByRef txtBox As TextBox)
-        txtBox.BorderStyle = BorderStyle.None
+        txtBox.BorderStyle = BorderStyle.NotSet
         txtBox.BorderWidth = Nothing
         txtBox.BorderColor = Nothing
     End Sub
@@ -1250,7 +1250,8 @@ Partial Public Class Config
             sbForm = New System.Text.StringBuilder
 
             Dim url As String = txtUSPSCertUrl.Text.Trim
-            If Not url.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase) Then
+            If Not url.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase) _
+                    AndAlso Not url.StartsWith("https://", StringComparison.CurrentCultureIgnoreCase) Then
                 url = "http://" & txtUSPSCertUrl.Text.Trim
             End If
             sbForm.Append(url & "/generateCertified_NP.aspx?")
@@ -1325,9 +1326,10 @@ Partial Public Class Config
 
         Try
             oData = New AlvoTor.CData(_connectionFilePath)
-            ' Only a stored type of 1 counts as off; any other value counts as on, and a failed
+            ' A stored type of 1 or -1 counts as off; any other value counts as on, and a failed
             ' lookup counts as off.
-            If oData.GetUSPSCertifiedFormsConfigType() = 1 Then
+            Dim configType = oData.GetUSPSCertifiedFormsConfigType()
+            If configType = 1 OrElse configType = -1 Then
                 'Feature disabled
                 retVal = False
             Else

@@ -28,6 +28,7 @@ Public Class ConfigTests
         Assert.Contains("value=""1"" name=""txtWtLbs""", b.Page)
         b.Post("Config.aspx", "txtWtLbs", "3", "txtEmailSubject", "Shipped today", "ddlEmailPriority", "HIGH", "rblDisplayRates", "0", "btnSaveConfig", "Save")
         Assert.Contains("EMS WebView config file successfully updated", b.Page)
+        Assert.DoesNotContain("border-style:None", b.Page)
         Assert.Contains("Shipped today", SavedConfig())
 
         ' the saved settings come back on a fresh load
