@@ -268,7 +268,8 @@ Partial Public Class _Default
                                        cfg.DisplayBatchOfMailType, _
                                        cfg.DefaultShipmentType)
         Catch ex As Exception
-            ' On any failure no shipment type script is registered and nothing is logged.
+            ' On any failure no shipment type script is registered; the error is logged.
+            log.Error("RTS.ResetShipmentType", ex)
             Exit Sub
         Finally
             cfg = Nothing
