@@ -266,7 +266,7 @@ Partial Public Class _Default
     End Sub
     Private Sub RemoveInvalidDataStyle(ByRef txtBox As TextBox)
 
-        txtBox.BorderStyle = BorderStyle.None
+        txtBox.BorderStyle = BorderStyle.NotSet
         ' Nothing gives the structure defaults (empty Unit, empty Color), so no width or colour is
         ' rendered and the page CSS applies.
         txtBox.BorderWidth = Nothing
@@ -477,7 +477,7 @@ Partial Public Class _Default
                         If cAV.AVCorrectionCodeMessages IsNot Nothing Then
                             If cAV.AVCorrectionCodeMessages.Length > 0 Then Call ShowAddressValidationPopup(cAV, False)
                         Else
-                            If .Message.Trim <> String.Empty Then System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "warn", "avErrorMsg = 'An ERROR occurred while processing Address Validation: " & CStr(.Message.Trim) & "';", True)
+                            If .Message.Trim <> String.Empty Then System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "warn", "avErrorMsg = 'An ERROR occurred while processing Address Validation: " & CStr(.Message.Trim).Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace("/", "\/") & "';", True)
 
                             ' The validation produced no usable result, so the address is saved or
                             ' submitted as entered.
@@ -499,7 +499,7 @@ Partial Public Class _Default
         End Try
 
     End Function
-    Private Function ValidateWebViewAddressValidation(ByVal msg As String) As Boolean
+    Private Function ValidateWebViewAddressValidation(ByRef msg As String) As Boolean
 
         Dim oSecurity As CSecurity = Nothing
 
@@ -544,7 +544,7 @@ Partial Public Class _Default
                     ' gives "6789". A hyphen at position 0 is ignored. InZIPCode still holds the
                     ' full text, hyphen included.
                     If txtAddBookZipCode.Text.IndexOf("-") > 0 Then
-                        .InPlus4 = txtAddBookZipCode.Text.Trim.Substring(txtAddBookZipCode.Text.IndexOf("-") + 1)
+                        .InPlus4 = txtAddBookZipCode.Text.Trim.Substring(txtAddBookZipCode.Text.Trim.IndexOf("-") + 1)
                     End If
                 Else
                     .InResidentialFlag = chkNewShipToRes.Checked
@@ -556,7 +556,7 @@ Partial Public Class _Default
                     .InState = txtNewShipToState.Text.Trim
                     .InZIPCode = txtNewShipToZipCode.Text.Trim
                     If txtNewShipToZipCode.Text.IndexOf("-") > 0 Then
-                        .InPlus4 = txtNewShipToZipCode.Text.Trim.Substring(txtNewShipToZipCode.Text.IndexOf("-") + 1)
+                        .InPlus4 = txtNewShipToZipCode.Text.Trim.Substring(txtNewShipToZipCode.Text.Trim.IndexOf("-") + 1)
                     End If
                 End If
             End With
