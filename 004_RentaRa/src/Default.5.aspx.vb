@@ -442,9 +442,10 @@ Partial Public Class _Default
 
             ' This flag is read by odsInquiry_Selecting during DataBind to force the first page.
             ' It is reset in the Finally block so that later paging and sorting binds keep their
-            ' position. Context.Cache is application-wide, so while the flag is set, every request
-            ' in the application sees it.
-            Context.Cache("InquiryNewSearch") = True
+            ' position. Session is kept per user, so other users do not see the flag.
+            Session("InquiryNewSearch") = True
+            Session("InquiryPage") = 0
+            grdInquiry.PageIndex = 0
 
             log.Debug("Executing Inquiry search")
 
@@ -473,8 +474,8 @@ Partial Public Class _Default
             log.Error("RTS.ProcessInquirySearch", ex)
             DisplaySearchMessage(lblInquirySearchMsg, SearchResults.Other, "An ERROR occurred while searching for records")
         Finally
-            If Not Context.Cache("InquiryNewSearch") Is Nothing Then
-                Context.Cache("InquiryNewSearch") = False
+            If Not Session("InquiryNewSearch") Is Nothing Then
+                Session("InquiryNewSearch") = False
             End If
         End Try
     End Sub
@@ -485,12 +486,12 @@ Partial Public Class _Default
 
     ''' <summary>
     ''' After a sort, restores the page index saved by the last paging. If no paging has happened
-    ''' yet, the cache entry is Nothing and CInt(Nothing) gives page 0.
+    ''' yet, the entry is Nothing and CInt(Nothing) gives page 0.
     ''' </summary>
     Private Sub odsInquiry_Selected(sender As Object, e As System.Web.UI.WebControls.ObjectDataSourceStatusEventArgs) Handles odsInquiry.Selected
-        If Not Context.Cache("InquirySorting") Is Nothing Then
-            If CBool(Context.Cache("InquirySorting")) Then
-                grdInquiry.PageIndex = CInt(Context.Cache("InquiryPage"))
+        If Not Session("InquirySorting") Is Nothing Then
+            If CBool(Session("InquirySorting")) Then
+                grdInquiry.PageIndex = CInt(Session("InquiryPage"))
             End If
         End If
     End Sub
@@ -500,10 +501,10 @@ Partial Public Class _Default
     ''' first paging or sorting, and nothing while sorting.
     ''' </summary>
     Private Sub odsInquiry_Selecting(sender As Object, e As System.Web.UI.WebControls.ObjectDataSourceSelectingEventArgs) Handles odsInquiry.Selecting
-        If Not Context.Cache("InquirySorting") Is Nothing Then
-            If Not Context.Cache("InquirySorting") Then
-                If Not Context.Cache("InquiryNewSearch") Is Nothing Then
-                    If CBool(Context.Cache("InquiryNewSearch")) Then
+        If Not Session("InquirySorting") Is Nothing Then
+            If Not Session("InquirySorting") Then
+                If Not Session("InquiryNewSearch") Is Nothing Then
+                    If CBool(Session("InquiryNewSearch")) Then
                         'a new search starts on the first page
                         e.Arguments.StartRowIndex = 0
                     End If
@@ -511,7 +512,7 @@ Partial Public Class _Default
 
                 ' Remembers the first row requested, for example 20 when 10 rows per page are
                 ' shown on page 3.
-                Context.Cache("InquiryRowIndex") = e.Arguments.StartRowIndex
+                Session("InquiryRowIndex") = e.Arguments.StartRowIndex
             End If
         End If
     End Sub
@@ -519,8 +520,8 @@ Partial Public Class _Default
     Private Sub grdInquiry_PageIndexChanging(sender As Object, e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdInquiry.PageIndexChanging
         log.Debug("RTS Page/Inquiry - grdInquiry.PageIndexChanging")
 
-        Context.Cache("InquirySorting") = False
-        Context.Cache("InquiryPage") = e.NewPageIndex
+        Session("InquirySorting") = False
+        Session("InquiryPage") = e.NewPageIndex
         ' Clears the selection so that the same row position is not shown as selected on the new
         ' page.
         grdInquiry.SelectedIndex = -1
@@ -547,7 +548,7 @@ Partial Public Class _Default
     Private Sub grdInquiry_Sorting(sender As Object, e As System.Web.UI.WebControls.GridViewSortEventArgs) Handles grdInquiry.Sorting
         log.Debug("RTS Page/Inquiry - grdInquiry.Sorting")
 
-        Context.Cache("InquirySorting") = True
+        Session("InquirySorting") = True
     End Sub
 
     ''' <summary>
@@ -573,7 +574,7 @@ Partial Public Class _Default
             If FindInquiryTransaction(transNum) Then
                 log.Debug("Selected Inquiry record loaded")
             Else
-                DisplaySearchMessage(lblAddBookSearchMsg, SearchResults.Other, "A possible ERROR occurred while loading record")
+                DisplaySearchMessage(lblInquirySearchMsg, SearchResults.Other, "A possible ERROR occurred while loading record")
             End If
         Catch ex As Exception
             log.Error("RTS.ProcessInquiryRowSelection", ex)
