@@ -82,11 +82,11 @@ Public Class ImageGenerator
             barcode = New CBarcode
 
             Dim value As String = Request.QueryString("imgtext")
-            Dim barcodeImage As System.Drawing.Image
-            barcodeImage = barcode.CreateCode128BarcodeImage(value)
+            Using barcodeImage As System.Drawing.Image = barcode.CreateCode128BarcodeImage(value)
 
-            Response.ContentType = "image/gif"
-            barcodeImage.Save(Response.OutputStream, System.Drawing.Imaging.ImageFormat.Gif)
+                Response.ContentType = "image/gif"
+                barcodeImage.Save(Response.OutputStream, System.Drawing.Imaging.ImageFormat.Gif)
+            End Using
 
             log.Debug("No errors received while generating RTS barcode image")
 
