@@ -95,7 +95,7 @@ Public Class Login
                 Dim shipperId As Int32
 
                 ' Save shipper Id in Session if a shipper is selected
-                If ddlShippers.SelectedIndex > 0 Then
+                If ddlShippers.SelectedIndex >= 0 Then
 
                     ' If the shipper selected does not exist in the UFD file display a message
                     shipperId = Convert.ToInt32(ddlShippers.SelectedValue)
@@ -232,7 +232,7 @@ Public Class Login
                 log.Debug("Retrieved Shipper data")
 
                 While DTR.Read()
-                    item = New ListItem(String.Format("{0} | {1} {2}", DTR("Company_Name_VC"), DTR("Zip_VC").ToString.Trim.Substring(0, 5), DTR("State_VC").ToString.Trim))
+                    item = New ListItem(String.Format("{0} | {1} {2}", DTR("Company_Name_VC"), Microsoft.VisualBasic.Left(DTR("Zip_VC").ToString.Trim, 5), DTR("State_VC").ToString.Trim))
                     item.Value = CStr(DTR("Company_ID"))
 
                     ddlShippers.Items.Add(item)
