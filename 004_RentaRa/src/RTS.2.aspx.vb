@@ -330,7 +330,7 @@ Partial Public Class _Default
 
                 ' Counting starts at 1, so the 2nd, 4th and later even rows are shaded.
                 If index Mod 2 = 0 Then
-                    newRow.Style("background-color") = "FFFF99"
+                    newRow.Style("background-color") = "#FFFF99"
                 End If
 
                 newRow.Style.Add("cursor", "pointer")
@@ -340,11 +340,14 @@ Partial Public Class _Default
                 tblIntlBestWay.Rows.Add(newRow)
             Next
         Catch ex As Exception
+            log.Error("RTS.LoadIntlBestWayGrid", ex)
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' Builds "month date, year" using the current year and parses it with the current culture. On
+    ''' Builds "month date, year" using the current year, moved to the next year when that date is
+    ''' nearer to today, and parses it with the current culture. On
     ''' a parse failure it logs the error and returns False.
     ''' </summary>
     Private Function IsSaturday(ByVal calMonth As String, ByVal calDate As String) As Boolean
@@ -356,6 +359,9 @@ Partial Public Class _Default
 
             iYear = Year(Today)
             dtShipDate = Convert.ToDateTime(calMonth & " " & calDate & ", " & iYear.ToString)
+            If dtShipDate.AddYears(1).Subtract(Today).Duration() < dtShipDate.Subtract(Today).Duration() Then
+                dtShipDate = dtShipDate.AddYears(1)
+            End If
 
             ' With Monday as the first day, Weekday gives Monday = 1 … Saturday = 6, which equals
             ' DayOfWeek.Saturday (6).
