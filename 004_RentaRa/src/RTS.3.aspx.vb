@@ -37,6 +37,7 @@ Partial Public Class _Default
                     chkUseCEL43B.Visible = False
                     chkUseCEL43B.Checked = False
                     lblUseCEL43.Visible = False
+                    btnPrintCertForm.Visible = True
                 Else
                     'Default to show both options
                     rbUseLCD811.Visible = True
@@ -167,7 +168,7 @@ Partial Public Class _Default
                 ' The flag must be True before DataBind, because odsAddress_Selecting reads it to
                 ' restart the grid at row 0 for a new search. The Finally block sets it back to
                 ' False.
-                Context.Cache("AddressNewSearch") = True
+                Session("AddressNewSearch") = True
 
                 'Search for Address record(s) based on search criteria entered
                 log.Debug("Executing Address search")
@@ -216,8 +217,8 @@ Partial Public Class _Default
         Finally
             ' The flag is reset only if the key exists, so an error before it was set does not
             ' create it.
-            If Not Context.Cache("AddressNewSearch") Is Nothing Then
-                Context.Cache("AddressNewSearch") = False
+            If Not Session("AddressNewSearch") Is Nothing Then
+                Session("AddressNewSearch") = False
             End If
         End Try
     End Sub
@@ -330,8 +331,8 @@ Partial Public Class _Default
         log.Debug("RTS Page - grdAddressSearchResults.PageIndexChanging")
         ' Paging clears the sorting flag and stores the new page index. odsAddress_Selected
         ' restores that index only after a sort.
-        Context.Cache("AddressSorting") = False
-        Context.Cache("AddressPage") = e.NewPageIndex
+        Session("AddressSorting") = False
+        Session("AddressPage") = e.NewPageIndex
     End Sub
 
     Private Sub grdAddressSearchResults_RowCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewCommandEventArgs) Handles grdAddressSearchResults.RowCommand
@@ -358,35 +359,35 @@ Partial Public Class _Default
         log.Debug("RTS Page - grdAddressSearchResults.Sorting")
         ' This tells odsAddress_Selecting not to reset the start row, and tells
         ' odsAddress_Selected to restore the saved page index.
-        Context.Cache("AddressSorting") = True
+        Session("AddressSorting") = True
     End Sub
 
     Private Sub odsAddress_Selected(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.ObjectDataSourceStatusEventArgs) Handles odsAddress.Selected
         'Called ON the Address ObjectDataSource (ODS) control object when retrieving records
         'Resets the index of the first row to be displayed in grid back to original value
-        If Not (Context.Cache("AddressSorting") Is Nothing) Then
-            If CType(Context.Cache("AddressSorting"), Boolean) Then
+        If Not (Session("AddressSorting") Is Nothing) Then
+            If CType(Session("AddressSorting"), Boolean) Then
                 ' If AddressPage was never stored, CType(Nothing, Integer) gives 0, so the grid
                 ' returns to the first page.
-                grdAddressSearchResults.PageIndex = CType(Context.Cache("AddressPage"), Integer)
+                grdAddressSearchResults.PageIndex = CType(Session("AddressPage"), Integer)
             End If
         End If
     End Sub
     Private Sub odsAddress_Selecting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.ObjectDataSourceSelectingEventArgs) Handles odsAddress.Selecting
         'Called just BEFORE the Address ObjectDataSource (ODS) control object
         'retrieves records. Resets the index of the first row to be displayed in grid
-        Context.Cache("AddressSearch") = "Address"
+        Session("AddressSearch") = "Address"
 
-        If Not (Context.Cache("AddressSorting") Is Nothing) Then
+        If Not (Session("AddressSorting") Is Nothing) Then
             ' Only paging and new searches reach here, not sorting. A new search forces the start
             ' row to 0, and the start row used is always saved in AddressRowIndex.
-            If CType(Not (Context.Cache("AddressSorting")), Boolean) Then
-                If Not (Context.Cache("AddressNewSearch") Is Nothing) Then
-                    If CType(Context.Cache("AddressNewSearch"), Boolean) Then
+            If CType(Not (Session("AddressSorting")), Boolean) Then
+                If Not (Session("AddressNewSearch") Is Nothing) Then
+                    If CType(Session("AddressNewSearch"), Boolean) Then
                         e.Arguments.StartRowIndex = 0
                     End If
                 End If
-                Context.Cache("AddressRowIndex") = e.Arguments.StartRowIndex
+                Session("AddressRowIndex") = e.Arguments.StartRowIndex
             End If
         End If
     End Sub
