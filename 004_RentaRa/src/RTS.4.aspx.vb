@@ -278,10 +278,10 @@ Partial Public Class _Default
                         em.RTS_CarrierClass = SelectedCarrierClass()
                         em.RTS_Notes = rts.TransactionNotes
 
-                        ' BeginInvoke is given no callback, so this page neither waits for the
-                        ' send nor sees its result; DelegateCallback is not attached here.
+                        ' BeginInvoke is given DelegateCallback, which ends the call and logs its
+                        ' result; this page does not wait for the send.
                         Dim td As New AsyncTaskDelegate(AddressOf em.SendEmailSynchronously)
-                        td.BeginInvoke(Nothing, Nothing)
+                        td.BeginInvoke(AddressOf DelegateCallback, Nothing)
 
                         log.Debug("Call made to send out email asynchronously")
                     Else
@@ -312,6 +312,8 @@ Partial Public Class _Default
     ''' </summary>
     Private Sub DelegateCallback(ByVal ar As IAsyncResult)
         Dim ar2 As AsyncResult = Nothing
+        ' The send may end after the page is disposed, which releases the page's log.
+        Dim log As log4net.ILog = log4net.LogManager.GetLogger(GetType(_Default))
 
         Try
             log.Debug("Asynchronous email callback")
@@ -336,13 +338,14 @@ Partial Public Class _Default
 
     ''' <summary>
     ''' The message is passed as the SendAsync user state so SMTPClient_Completed can dispose it
-    ''' once the send finishes. The Finally block below only drops the local references and does not
-    ''' dispose the message, because the send may still be in flight.
+    ''' once the send finishes. The Finally block below disposes the message and client only when
+    ''' the send was not started, because otherwise the send may still be in flight.
     ''' </summary>
     Private Sub SendRTSEmailAsync(ByVal rts As CTransaction)
         Dim em As CEmail = Nothing
         Dim mm As MailMessage = Nothing
         Dim smtp As SmtpClient = Nothing
+        Dim sendStarted As Boolean = False
 
         Try
             'Load the email object if email is on
@@ -367,6 +370,7 @@ Partial Public Class _Default
                     AddHandler smtp.SendCompleted, New SendCompletedEventHandler(AddressOf SMTPClient_Completed)
                     Dim userState As Object = mm 'Pass the e-mail message object to the callback
                     smtp.SendAsync(mm, userState)
+                    sendStarted = True
                 Else
                     lblSubmitMessage.Text = "Email configuration settings did not pass validation"
                 End If
@@ -378,6 +382,11 @@ Partial Public Class _Default
         Finally
             'Release email object
             em = Nothing
+
+            If Not sendStarted Then
+                If smtp IsNot Nothing Then smtp.Dispose()
+                If mm IsNot Nothing Then mm.Dispose()
+            End If
 
             'Release smtp object
             smtp = Nothing
@@ -454,6 +463,9 @@ Partial Public Class _Default
             If Not (mm Is Nothing) Then
                 mm.Dispose()
                 mm = Nothing
+            End If
+            If TypeOf sender Is SmtpClient Then
+                CType(sender, SmtpClient).Dispose()
             End If
         End Try
 
@@ -639,7 +651,7 @@ Partial Public Class _Default
     ''' <summary>
     ''' hdnSubmit is set to "Cancel" when validation fails, which tells the client the request was
     ''' not sent. The on-the-fly address is validated before the rest of the form. Exceptions are
-    ''' logged only at Debug level.
+    ''' logged as errors and also cancel the submission.
     ''' </summary>
     Private Sub ProcessSubmitRTS()
         Dim isNewShipToOnTheFly As Boolean = False
@@ -676,7 +688,9 @@ Partial Public Class _Default
             End If
 
         Catch ex As Exception
-            log.Debug("RTS.ProcessSubmitRTS", ex)
+            log.Error("RTS.ProcessSubmitRTS", ex)
+            lblSubmitMessage.Text = "An error occurred while submitting the request"
+            hdnSubmit.Value = "Cancel"
         End Try
     End Sub
 
