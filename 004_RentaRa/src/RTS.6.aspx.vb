@@ -349,7 +349,8 @@ Partial Public Class _Default
 				Return False
 			End If
            Catch ex As Exception
-
+               log.Error("RTS.FindAddress", ex)
+               Throw
            End Try
        End Function
 
