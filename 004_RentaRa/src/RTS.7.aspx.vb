@@ -190,6 +190,8 @@ Partial Public Class _Default
                     EnableInquiryReprintFormButton(True)
                 End If
 
+                Return True
+
             Else
                 ' tran does not exist
                 Return False

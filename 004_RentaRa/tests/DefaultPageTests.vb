@@ -233,6 +233,7 @@ Public Class DefaultPageTests
         page = Click(b, "btnInquirySearch", "ddlInquirySearchType", "0", "txtInquiryFromDate", today, "txtInquiryToDate", today)
         Assert.Matches(New Regex(String.Format("<td>{0}</td>.*<td>{1}</td>.*<td>{2}</td>", auto.Substring(3), second.Substring(3), first.Substring(3)), RegexOptions.Singleline), page)
         b.Post("Default.aspx", "__EVENTTARGET", "grdInquiry", "__EVENTARGUMENT", "Select$2")
+        Assert.DoesNotContain("A possible ERROR occurred while loading record", b.Page)
         Assert.Equal(first, Value(b.Page, "txtInqRTSId"))
         Assert.Equal("Not Selected", Value(b.Page, "txtInqService"))
         Assert.Contains("RTSForm.aspx?inquiry=true", Click(b, "btnInquiryReprint", "hdnWidth", "1024", "hdnHeight", "768"))
