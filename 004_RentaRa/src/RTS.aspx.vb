@@ -363,13 +363,12 @@ Partial Public Class _Default
                             log.Debug("ShipTo Country: " & txtShipToCountry.Text)
                         End If
 
-                        ' Convert.ToInt32 throws on an empty or fractional value such as "4.5".
-                        ' That ends in the Catch, which shows "Service Not Available". Best Way
-                        ' accepts decimal ounces.
-                        .WeightLbs = Convert.ToInt32(txtLbs.Text)
+                        ' TryParse writes 0 into the property when the text is not a number, as
+                        ' in Best Way; ValidRateInfo has already rejected a weight of 0 lbs 0 ozs.
+                        Int32.TryParse(txtLbs.Text, .WeightLbs)
                         log.Debug("Wt lbs: " & txtLbs.Text)
 
-                        .WeightOzs = Convert.ToInt32(txtOzs.Text)
+                        Decimal.TryParse(txtOzs.Text, .WeightOzs)
                         log.Debug("Wt ozs: " & txtOzs.Text)
 
                         .ResidentialFlag = IsShipToResidentialAddress()
@@ -439,7 +438,11 @@ Partial Public Class _Default
             End If
 
             'check whether the weight input will give a 0lb, 0oz shipment weight; if so do not enable the rate button
-            If Convert.ToInt32(txtLbs.Text) = 0 And Convert.ToInt32(txtOzs.Text) = 0 Then
+            Dim lbs As Integer = 0
+            Dim ozs As Decimal = 0
+            Int32.TryParse(txtLbs.Text, lbs)
+            Decimal.TryParse(txtOzs.Text, ozs)
+            If lbs = 0 And ozs = 0 Then
                 isValid = False
             End If
 
@@ -467,7 +470,7 @@ Partial Public Class _Default
             Return (isValid)
 
         Catch ex As Exception
-            ' An empty or non-integer weight box makes Convert.ToInt32 throw and lands here. The
+            ' Any unexpected error lands here. The
             ' function then returns False, the default, since this path returns nothing
             ' explicitly.
             log.Error("RTS.ValidRateInfo", ex)
@@ -597,8 +600,8 @@ Partial Public Class _Default
                 log.Debug("Wt lbs: " & .WeightLbs.ToString())
 
                 Dim weightOzsStr As String = txtOzs.Text
-                ' Ounces are parsed as Decimal here, so values such as "4.5" are accepted, unlike
-                ' in GetRate.
+                ' Ounces are parsed as Decimal here, so values such as "4.5" are accepted, as in
+                ' GetRate.
                 Decimal.TryParse(weightOzsStr, .WeightOzs)
                 log.Debug("Wt ozs: " & .WeightOzs.ToString())
 
