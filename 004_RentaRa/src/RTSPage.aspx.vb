@@ -262,9 +262,9 @@ Partial Public Class _Default
     Private Function ValidateAddressOnTheFlyAttn() As Boolean
         Try
             If Not txtNewShipToAttnPhone.Text.Trim = String.Empty _
-                And Not txtNewShipToAttnPhoneExt.Text.Trim = String.Empty _
-                And Not txtNewShipToAttnFax.Text.Trim = String.Empty _
-                And Not txtNewShipToAttnEmail1.Text.Trim = String.Empty Then
+                Or Not txtNewShipToAttnPhoneExt.Text.Trim = String.Empty _
+                Or Not txtNewShipToAttnFax.Text.Trim = String.Empty _
+                Or Not txtNewShipToAttnEmail1.Text.Trim = String.Empty Then
                 If txtNewShipToAttnName.Text.Trim = String.Empty Then
                     SetInvalidDataTextBoxStyle(StyleType.Required, txtNewShipToAttnName)
                     Return False
@@ -586,11 +586,11 @@ Partial Public Class _Default
     ''' </summary>
     Private Sub odsAccount1_Selected(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.ObjectDataSourceStatusEventArgs) Handles odsAccount1.Selected
         'This allows to run paging and sorting actions only once
-        If Not Context.Cache("Acct1Sorting") Is Nothing Then
+        If Not Session("Acct1Sorting") Is Nothing Then
             ' Acct1Sorting is True after a sort and False after a page change. Until either event
             ' has run the key is absent, and nothing here changes.
-            If CBool(Context.Cache("Acct1Sorting")) Then
-                grdAcct1SearchResults.PageIndex = CInt(Context.Cache("Acct1Page"))
+            If CBool(Session("Acct1Sorting")) Then
+                grdAcct1SearchResults.PageIndex = CInt(Session("Acct1Page"))
             End If
         End If
     End Sub
@@ -599,21 +599,21 @@ Partial Public Class _Default
     ''' This runs only when the last grid action was a page change, not a sort.
     ''' </summary>
     Private Sub odsAccount1_Selecting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.ObjectDataSourceSelectingEventArgs) Handles odsAccount1.Selecting
-        If Not Context.Cache("Acct1Sorting") Is Nothing Then
-            If Not Context.Cache("Acct1Sorting") Then
+        If Not Session("Acct1Sorting") Is Nothing Then
+            If Not Session("Acct1Sorting") Then
                 'This verifies when performing a new search to start on the first page if an earlier
                 'search was conducted and/or successful. - 08/07/2014
-                If Not Context.Cache("Acct1NewSearch") Is Nothing Then
+                If Not Session("Acct1NewSearch") Is Nothing Then
                     ' A new search starts on the first row, even if the previous results were
                     ' paged further on.
-                    If CBool(Context.Cache("Acct1NewSearch")) Then
+                    If CBool(Session("Acct1NewSearch")) Then
                         'Reset start row index to 0.
                         e.Arguments.StartRowIndex = 0
                     End If
                 End If
 
                 ' The start row actually used is recorded after any reset to 0.
-                Context.Cache("Acct1RowIndex") = e.Arguments.StartRowIndex
+                Session("Acct1RowIndex") = e.Arguments.StartRowIndex
             End If
         End If
     End Sub
@@ -623,15 +623,15 @@ Partial Public Class _Default
 
         ' This flag tells the Selected handler to restore the stored page after the sorted data is
         ' bound.
-        Context.Cache("Acct1Sorting") = True
+        Session("Acct1Sorting") = True
     End Sub
 
     Private Sub grdAcct1SearchResults_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdAcct1SearchResults.PageIndexChanging
         log.Debug("RTS Page - grdAcct1SearchResults.PageIndexChanging")
 
-        Context.Cache("Acct1Sorting") = False
+        Session("Acct1Sorting") = False
         ' The target page is stored so a later sort can reapply it.
-        Context.Cache("Acct1Page") = e.NewPageIndex
+        Session("Acct1Page") = e.NewPageIndex
     End Sub
 
     Private Sub grdAcct1SearchResults_RowCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewCommandEventArgs) Handles grdAcct1SearchResults.RowCommand
