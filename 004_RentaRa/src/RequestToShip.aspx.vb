@@ -64,7 +64,7 @@ Partial Public Class _Default
             Dim clientscript As String = String.Format("window.open('{0}');", GetCertFormString())
             ScriptManager.RegisterClientScriptBlock(Page, GetType(Page), "PopupScript", clientscript, True)
         Catch ex As Exception
-
+            log.Error("RTS.btnPrintCertForm_Click", ex)
         End Try
         
     End Sub
@@ -72,7 +72,7 @@ Partial Public Class _Default
         Dim ret As New StringBuilder
         Dim sCertifiedFormsURL As String = Session("Config").USPSCertifiedFormsURL
 
-        If (Not sCertifiedFormsURL.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase)) Then
+        If (Not sCertifiedFormsURL.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase)) AndAlso (Not sCertifiedFormsURL.StartsWith("https://", StringComparison.CurrentCultureIgnoreCase)) Then
             sCertifiedFormsURL = "http://" & sCertifiedFormsURL
         End If
 
@@ -204,7 +204,7 @@ Partial Public Class _Default
             If ddlCarriers.SelectedValue = CCarrier.Carrier.USPS And chkCertMail.Checked And hdnCertFormNo.Value.Length > 0 Then
                 uriString = Session("Config").USPSCertifiedFormsURL()
                 'So we don't break any previous fully qualified url settings
-                If (Not uriString.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase)) Then
+                If (Not uriString.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase)) AndAlso (Not uriString.StartsWith("https://", StringComparison.CurrentCultureIgnoreCase)) Then
                     uriString = "http://" & uriString
                 End If
                 ' The trailing slash is ensured here so "exports/" joins the path correctly.
@@ -295,7 +295,7 @@ Partial Public Class _Default
                 txtSpecialServices.Text = FormatNumber(Convert.ToDecimal(txtSpecialServices.Text) - Convert.ToDecimal(chkRestrictedDelivery.Attributes.Item("value")), 2)
             End If
             UpdateTotalRate()
-            ShowCertifiedMailOptions(chkRestrictedDelivery.Checked)
+            ShowCertifiedMailOptions(chkCertMail.Checked)
         Catch ex As Exception
             log.Error("RTS.chkRestrictedDelivery_CheckedChanged", ex)
         End Try
