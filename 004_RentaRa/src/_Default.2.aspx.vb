@@ -641,6 +641,8 @@ Partial Public Class _Default
                     End If
 
                     lblSubmitMessage.Text = "RTS Transaction successfully submitted"
+
+                    Return True
                 End If
             Else
                 lblSubmitMessage.Text = "An ERROR occurred while recording RTS Transaction"
