@@ -355,7 +355,7 @@ Partial Public Class _Default
                         displayPopup = True
                     ElseIf (String.Compare(.InState, .OutState, True) <> 0) Then
                         displayPopup = True
-                    ElseIf (String.Compare(.InZIPCode.Substring(0, 5), .OutZIPCode.Substring(0, 5), True) <> 0) Then
+                    ElseIf (String.Compare(Microsoft.VisualBasic.Strings.Left(.InZIPCode, 5), Microsoft.VisualBasic.Strings.Left(.OutZIPCode, 5), True) <> 0) Then
                         displayPopup = True
                     End If
 
