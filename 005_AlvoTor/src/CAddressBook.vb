@@ -1365,8 +1365,8 @@ Public Class CAddressBook
                            "ORDER BY Address_Book_Attention_T.Attn_Name_VC; " + _
                            "SELECT * FROM Address_Book_Attn_Email_T WHERE Ship_To_ID IN " + _
                            "(SELECT Ship_To_ID FROM Address_Book_T WHERE Ship_To_Number_VC = '" + Replace(shipToNumber.Trim, "'", "''") + "') ORDER BY Attn_Email_Address_VC; " + _
-                           "SELECT Ship_To_Attn_Name_VC FROM Address_Book_T WHERE Ship_To_Number_VC = '" + Replace(shipToNumber, "'", "''") + "';" + _
-                           "SELECT Available_To_Name_VC FROM Address_Book_T WHERE Ship_To_Number_VC = '" + Replace(shipToNumber, "'", "''") + "'")
+                           "SELECT Ship_To_Attn_Name_VC FROM Address_Book_T WHERE Ship_To_Number_VC = '" + Replace(shipToNumber.Trim, "'", "''") + "';" + _
+                           "SELECT Available_To_Name_VC FROM Address_Book_T WHERE Ship_To_Number_VC = '" + Replace(shipToNumber.Trim, "'", "''") + "'")
 
             If dsAttentions.Tables.Count = 4 Then
 
@@ -2378,7 +2378,7 @@ Public Class CAddressBook
         Try
 
             Dim emailRgx As New System.Text.RegularExpressions.Regex( _
-                "^([a-zA-Z0-9_\-\.]+)@(([a-z0-9-]+(\.[a-z0-9-]+)*(\.[a-z]{2,}))|" + _
+                "^([a-zA-Z0-9_\-\.]+)@(([a-zA-Z0-9-]+(\.[a-zA-Z0-9-]+)*(\.[a-zA-Z]{2,}))|" + _
             "(([01]?\d\d?|2[0-4]\d|25[0-5])\.){3}([01]?\d\d?|25[0-5]|2[0-4]\d))$")
 
             Return emailRgx.IsMatch(email)
