@@ -735,6 +735,7 @@ Public Class CAddressValidation
                     End If
 
                     LoadCorrectionCodeMessage()
+                    _resultCode = String.Empty
                     LoadResultCodeMessage()
 
                     Return True
@@ -1370,7 +1371,7 @@ Public Class CAddressValidation
 
             If sErrorMsg.Length > 0 Then
                 ' When no line was appended, the previous array, possibly Nothing, is kept.
-                _correctionCodeMsgs = sErrorMsg.ToString.Split(vbNewLine)
+                _correctionCodeMsgs = sErrorMsg.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
             End If
 
         Catch ex As Exception
@@ -1388,8 +1389,8 @@ Public Class CAddressValidation
         Try
             log.Debug("Loading AV result code message")
 
-            ' An empty code maps to the success text. The success paths call this without setting
-            ' _resultCode and rely on its initial empty value to get that text. Codes that are not
+            ' An empty code maps to the success text. The success paths rely on an empty
+            ' _resultCode to get that text. Codes that are not
             ' listed leave _resultCodeMsg as it was.
             Select Case _resultCode
                 Case ""
@@ -1468,7 +1469,7 @@ Public Class CAddressValidation
             log.Debug("Loading DPV Code message")
 
             If _dpvCode.Length > 0 Then
-                ' Only the first character is used. An empty code leaves _dpvCodeMsg unchanged.
+                ' Only the first character is used. An empty code gets the no zip+4 message.
                 Select Case _dpvCode.Substring(0, 1).ToUpper
                     Case "Y"
                         _dpvCodeMsg = "DPV has confirmed Address1 and Suite numbers."
@@ -1481,6 +1482,8 @@ Public Class CAddressValidation
                     Case ""
                         _dpvCodeMsg = "No zip+4 was assigned so no DPV confirmation performed."
                 End Select
+            Else
+                _dpvCodeMsg = "No zip+4 was assigned so no DPV confirmation performed."
             End If
 
 
@@ -1723,8 +1726,9 @@ Public Class CAddressValidation
 
             ' Footnotes are read as two-character pairs and joined with ";". For example "AABB"
             ' gives "Matched to the ZIP+4 file;Matched to DPV file (all components confirmed)".
-            ' The text is appended to the existing _dpvFootNoteMsg rather than replacing it. An
+            ' The text replaces any earlier _dpvFootNoteMsg. An
             ' unrecognised pair still adds its separator.
+            _dpvFootNoteMsg = String.Empty
             For iPos As Integer = 0 To _dpvFootNote.Length - 1 Step 2
                 If Not _dpvFootNoteMsg = String.Empty Then
                     _dpvFootNoteMsg &= ";"
