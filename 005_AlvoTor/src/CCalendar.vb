@@ -1554,7 +1554,7 @@ Public Class CCalendar
             If Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) = Microsoft.VisualBasic.Month(_shipDate) Then
                 Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & " ORDER BY Month, Day")
             Else
-                Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE (Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & ") OR Month = " & Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) & " ORDER BY Month, Day")
+                Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE (Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & ") OR Month = " & Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) & " ORDER BY Month" & If(Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) < Microsoft.VisualBasic.Month(_shipDate), " DESC", "") & ", Day")
             End If
 
         Catch ex As Exception

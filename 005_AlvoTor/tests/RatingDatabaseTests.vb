@@ -84,6 +84,17 @@ Public Class RatingDatabaseTests
     End Function
 
     <Fact>
+    Public Sub BestWayCalendarClosesChristmasAndNewYearAcrossTheYearEnd()
+        Dim cal = Calendar("US")
+        cal.ShipDate = #12/21/2026#
+        Assert.True(cal.GetCalendarData(False, False))
+        ' from Monday 12/21, Christmas is day 5 and New Year's Day day 12
+        Dim holidays = Rows(cal.CalendarView, Function(r) CBool(r("UserDefinedNonDeliveryDay")))
+        Assert.Equal({5, 12}, holidays.Select(Function(r) CInt(r("Day"))).Distinct())
+        Assert.True(holidays.All(Function(r) CInt(r("ClassID")) = -1))
+    End Sub
+
+    <Fact>
     Public Sub BestWayCalendarMarksClosedDaysAndTheCheapestRate()
         Db.Table("INSERT INTO Best_Way_NonDelivery_Days_T VALUES (3, 10, 'Stocktaking')")
         Dim cal = Calendar("US")
