@@ -289,7 +289,7 @@ Partial Public Class CCarrier
 			' non-numeric or short ZIP throws, and the method then returns False.
 			For Each fDataRow In ds.Tables(0).Select("ZipCode = '" & Convert.ToInt32(shipFromZIPCode.Substring(0, 3)).ToString() & "'")
 				' Only the first matching row counts. A prefix missing from the file leaves its
-				' BMC at 0, so two unlisted prefixes compare as equal.
+				' BMC at 0, and a BMC of 0 is never treated as intra-BMC.
 				fBMC = CType(fDataRow("BMC"), Integer)
 				Exit For
 			Next
@@ -299,12 +299,13 @@ Partial Public Class CCarrier
 				Exit For
 			Next
 
-			If fBMC = tBMC Then
+			If fBMC <> 0 AndAlso fBMC = tBMC Then
 				Return True
 			Else
 				Return False
 			End If
 		Catch ex As Exception
+			log.Error("CCarrier.IsIntraBMC", ex)
 			Return False
 		Finally
 			If Not (ds Is Nothing) Then
