@@ -135,6 +135,9 @@ Partial Public Class CCarrier
                             ElseIf thisZone = "west" Then
                                 destColName = "UPS_Expedited_West_VC"
                             End If
+                            If destColName = String.Empty Then
+                                Return String.Empty
+                            End If
 
                             dt = _localData.GetDataTable("SELECT " & destColName & " FROM Country_Codes_T WHERE ISO_Code_VC = '" & _
                                 _shipToCountry.Substring(0, 2).Replace("'", "''") & "'")
