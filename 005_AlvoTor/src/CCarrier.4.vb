@@ -225,6 +225,7 @@ Partial Public Class CCarrier
                 Next 'End For Loop.
             End With
             log.Debug("Finished loading USPS rates for best way calendar")
+            LoadUSPSDomRatesForCalendar = True
         Catch ex As Exception
             log.Error("CCarrier.LoadUSPSDomRatesForCalendar", ex)
             ' Rethrows with the original stack, so callers see the failure after it is logged.
