@@ -299,15 +299,15 @@ Partial Public Class CCarrier
                 ' table or no match returns an empty string.
                 rows = _customCarrierClassTable.Select("FKey_ID = '" & TranslateCustomCarrierToClassFKeyID(ccClassID) & "'")
                 For Each dr In rows
-                    If dr("Line_1_VC") <> "" And Not IsDBNull(dr("Line_1_VC")) Then
+                    If Not IsDBNull(dr("Line_1_VC")) AndAlso dr("Line_1_VC") <> "" Then
                         ccclsName = Trim(CType(dr("Line_1_VC"), String))
                     End If
-                    If dr("Line_2_VC") <> "" And Not IsDBNull(dr("Line_2_VC")) Then
+                    If Not IsDBNull(dr("Line_2_VC")) AndAlso dr("Line_2_VC") <> "" Then
                         ' Lines are joined with one space, so when Line_1_VC is empty but
                         ' Line_2_VC is set, the result starts with a space.
                         ccclsName = ccclsName & " " & Trim(CType(dr("Line_2_VC"), String))
                     End If
-                    If dr("Line_3_VC") <> "" And Not IsDBNull(dr("Line_3_VC")) Then
+                    If Not IsDBNull(dr("Line_3_VC")) AndAlso dr("Line_3_VC") <> "" Then
                         ccclsName = ccclsName & " " & Trim(CType(dr("Line_3_VC"), String))
                     End If
                     Exit For
