@@ -239,7 +239,7 @@ Partial Public Class CCarrier
 
       Return False
     Catch ex As Exception
-
+      log.Error("CCarrier.LoadSaturdayPickupFee", ex)
     End Try
   End Function
 
