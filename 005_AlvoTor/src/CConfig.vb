@@ -1336,7 +1336,7 @@ Public Class CConfig
                                                     _defaultWtLbs = Convert.ToInt32(Convert.ToDecimal(xmlReader.Value.Trim))
                                                 Catch ex As Exception
                                                     log.Error("CConfig.LoadConfigFile [weight.lbs]", ex)
-                                                    _defaultWtLbs = 0
+                                                    _defaultWtLbs = 1
                                                 End Try
                                             Case "OZS"
                                                 Try
@@ -1913,7 +1913,7 @@ Public Class CConfig
             ' replaces the existing contents.
             Dim xmlTxtWriter As System.Xml.XmlTextWriter = Nothing
             Try
-                xmlTxtWriter = New System.Xml.XmlTextWriter(_configFilePath, System.Text.Encoding.ASCII)
+                xmlTxtWriter = New System.Xml.XmlTextWriter(_configFilePath, System.Text.Encoding.UTF8)
                 xmlTxtWriter.Formatting = System.Xml.Formatting.Indented
                 xmlDOC.Save(xmlTxtWriter)
                 log.Debug("Successfully updated EMS WebView config file")
@@ -2072,24 +2072,24 @@ Public Class CConfig
                 .WriteStartElement("account1Section")
                 .WriteAttributeString("display", _displayAcct1Section.ToString.ToLower)
                 .WriteAttributeString("required", _acct1Required.ToString.ToLower)
-                .WriteAttributeString("rename", _acct1Rename.ToLower)
+                .WriteAttributeString("rename", _acct1Rename.Trim)
                 .WriteEndElement()
 
                 .WriteStartElement("account2Section")
                 .WriteAttributeString("display", _displayAcct2Section.ToString.ToLower)
                 .WriteAttributeString("required", _acct2Required.ToString.ToLower)
-                .WriteAttributeString("rename", _acct2Rename.ToLower)
+                .WriteAttributeString("rename", _acct2Rename.Trim)
                 .WriteEndElement()
 
                 .WriteStartElement("account3Section")
                 .WriteAttributeString("display", _displayAcct3Section.ToString.ToLower)
                 .WriteAttributeString("required", _acct3Required.ToString.ToLower)
-                .WriteAttributeString("rename", _acct3Rename.ToLower)
+                .WriteAttributeString("rename", _acct3Rename.Trim)
                 .WriteEndElement()
 
                 .WriteStartElement("shippingNotesSection")
                 .WriteAttributeString("display", _displayNotesSection.ToString.ToLower)
-                .WriteAttributeString("rename", _notesRename.ToLower)
+                .WriteAttributeString("rename", _notesRename.Trim)
                 .WriteEndElement()
 
                 ' Closes configSections. The addressBook and userDefinedLinks elements that follow
