@@ -704,7 +704,7 @@ Partial Public Class CData
                 objCommand.Parameters("@GlobalEmailAddress10").Value = String.Empty
                 objCommand.Parameters("@GlobalEmailEvent10").Value = 0
 
-                objCommand.Parameters("@VerbalConfirmationName").Value = .UPSMisc_AddressValidationDate
+                objCommand.Parameters("@VerbalConfirmationName").Value = .UPSMisc_VerbalConfirmationName
                 objCommand.Parameters("@VerbalConfirmationPhone").Value = .UPSMisc_VerbalConfirmationPhone
                 objCommand.Parameters("@UPSAddressValid").Value = .UPSMisc_AddressValidated
                 objCommand.Parameters("@UPSAddressValidDate").Value = .UPSMisc_AddressValidationDate
