@@ -351,7 +351,7 @@ Partial Public Class CData
 				Next
 
 				counter = 0
-				For parameterIndex = 42 To 161
+				For parameterIndex = 47 To 166
 					' Every custom transit name starts with "@iCC6", for example
 					' "@iCC6042Transit". Other names in the range are skipped, and counter moves
 					' only on a match, so the array slots fill in parameter order.
@@ -368,7 +368,7 @@ Partial Public Class CData
 				Next
 
 				counter = 0
-				For parameterIndex = 162 To 281
+				For parameterIndex = 167 To 286
 					' Six characters are taken here, so "@smCC6042" gives "@smCC6". Only custom
 					' rate names match.
 					parmName = rCmd.Parameters(parameterIndex).ParameterName.Substring(0, 6)
