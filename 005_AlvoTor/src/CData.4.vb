@@ -274,15 +274,15 @@ Partial Public Class CData
         Dim cmd As SqlClient.SqlCommand = Nothing
 
         Try
-            If searchValue Is Nothing AndAlso searchValue = String.Empty Then Return 0
+            If searchValue Is Nothing OrElse searchValue = String.Empty Then Return 0
 
             ' This reads the shared flag set by the last UsingAcctDbInterchange call instead of
             ' querying again. The count comes from the cache entry written by
-            ' ExecuteAccountDbInterchange, so the search must run first for this level. A missing
+            ' ExecuteAccountDbInterchange, so the search must run first for these criteria. A missing
             ' entry converts to 0.
             If _usingAcctDbInterchange Then
                 With HttpContext.Current
-                    Return CInt(.Cache("Acct" + acctLevel.ToString() + "Count"))
+                    Return CInt(.Cache(AccountCountCacheKey(acctLevel, searchValue, searchBy, matchBy, acctProfile, userName)))
                 End With
             End If
 
@@ -433,7 +433,7 @@ Partial Public Class CData
                 ' The total is taken after profile filtering and before paging, so it covers every
                 ' matching row, not just one page. Early returns above leave any earlier cached
                 ' count in place.
-                .Cache.Insert("Acct" + acctLevel.ToString() + "Count", dv.Count)
+                .Cache.Insert(AccountCountCacheKey(acctLevel, searchValue, searchBy, matchBy, acctProfile, userName), dv.Count)
             End With
 
             ' Clone copies only the schema, so the page table starts empty.
@@ -538,6 +538,11 @@ Partial Public Class CData
         ' The bracket must be escaped first. Otherwise the brackets added for % and _ would be
         ' escaped again, turning "[_]" into "[[]_]". Example: "a_b%" becomes "a[_]b[%]".
         Return value.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]")
+    End Function
+
+    Private Shared Function AccountCountCacheKey(ByVal acctLevel As Integer, ByVal searchValue As String, ByVal searchBy As Integer, ByVal matchBy As Integer, ByVal acctProfile As Boolean, ByVal userName As String) As String
+        Dim user As String = If(userName, String.Empty)
+        Return "Acct" & acctLevel.ToString() & "Count|" & searchBy.ToString() & "|" & matchBy.ToString() & "|" & acctProfile.ToString() & "|" & user.Length.ToString() & "|" & user & "|" & If(searchValue, String.Empty)
     End Function
 
     ''' <summary>

@@ -26,6 +26,9 @@ Public Class AccountInterchangeTests
         Assert.Equal({"ACME SUPPLY", "ACME WEST"}, DatabaseTest.Column(ds, "Name"))
         Assert.Equal(2, data.GetAccountSearchResultsCount("Acme", 1, 0, 1, False, "JSMITH"))
         Assert.Equal({"A100"}, DatabaseTest.Column(data.SearchAccounts("A1", 0, 1, 1, False, "JSMITH", "Number DESC", 1, 1), "Number"))
+        ' each search keeps its own count
+        Assert.Equal({"A101"}, DatabaseTest.Column(data.SearchAccounts("A101", 0, 1, 1, False, "JSMITH", "", 0, 10), "Number"))
+        Assert.Equal(2, data.GetAccountSearchResultsCount("Acme", 1, 0, 1, False, "JSMITH"))
         Assert.Null(data.SearchAccounts("Z9", 0, 1, 1, False, "JSMITH", "", 0, 10))
 
         ' with the user's account profile, only its accounts; % and _ typed by the user match themselves
