@@ -249,7 +249,7 @@ Partial Public Class CData
                 .Parameters("@UPSVerbalConfirmName").Value = address.UPSMisc_VerbalConfirmationName
                 .Parameters("@UPSVerbalConfirmPhone").Value = address.UPSMisc_VerbalConfirmationPhone
                 .Parameters("@UPSAddrValid").Value = address.UPSMisc_AddressValidationStatus
-                .Parameters("@UPSAddrValidDate").Value = address.UPSMisc_AddressValidationStatus
+                .Parameters("@UPSAddrValidDate").Value = address.UPSMisc_AddrssValidationDate
 
                 ' Billing
                 .Parameters("@UPSPaymentType").Value = address.UPSBilling_PaymentType

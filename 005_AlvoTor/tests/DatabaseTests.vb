@@ -209,6 +209,7 @@ Public Class TransactionDatabaseTests
             Dim book As New CAddressBook(Db.IniFile)
             book.ShipTo_Number = If(commit, "T-KEPT", "T-DROPPED")
             book.ShipTo_Name = "Dock " & commit
+            book.UPSMisc_AddrssValidationDate = "01/02/2024"
             data.BeginTransaction()
             Assert.True(data.InsertRTSTransaction(Request(book.ShipTo_Name), True))
             Assert.True(data.UpdateAddressBook(book, book.AttnDetail, book.AttnEmail, book.GlobalEmail, True))
@@ -217,6 +218,7 @@ Public Class TransactionDatabaseTests
         Assert.Equal(CLng(before) + 1, Db.Scalar("SELECT COUNT(*) FROM RTS_Transaction_Main_T"))
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM Address_Book_T WHERE Ship_To_Number_VC LIKE 'T-%'"))
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM vwRTSTransactions WHERE Ship_To_Name_VC = 'Dock True'"))
+        Assert.Equal("01/02/2024", Db.Scalar("SELECT m.UPSAddrValidDate_VC FROM Address_Book_Misc_T m JOIN Address_Book_T a ON a.Ship_To_ID = m.Ship_To_ID WHERE a.Ship_To_Number_VC = 'T-KEPT'"))
     End Sub
 End Class
 
