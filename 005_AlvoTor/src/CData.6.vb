@@ -274,7 +274,7 @@ Partial Public Class CData
                             ' Uses the same rule as the phone XML: a contact with only a name gets
                             ' no phone row.
                             If (anyData = True) Then
-                                InsertAddressBookAttentionPhone(shipToID, attnDetail.Item(i)(0), attnDetail.Item(i)(1), attnDetail.Item(i)(2), attnDetail.Item(i)(3), trans)
+                                If Not InsertAddressBookAttentionPhone(shipToID, attnDetail.Item(i)(0), attnDetail.Item(i)(1), attnDetail.Item(i)(2), attnDetail.Item(i)(3), trans) Then Return False
                             End If
 
                             'email info
@@ -283,7 +283,7 @@ Partial Public Class CData
                                     ' strEmail(1) is converted to Integer at the call. A
                                     ' non-numeric event throws, which ends the whole loop through
                                     ' the Catch below.
-                                    InsertAddressBookAttentionEmail(shipToID, attnDetail.Item(i)(0), strEmail(0), strEmail(1), trans)
+                                    If Not InsertAddressBookAttentionEmail(shipToID, attnDetail.Item(i)(0), strEmail(0), strEmail(1), trans) Then Return False
                                 Next
                             End If
 
@@ -297,7 +297,7 @@ Partial Public Class CData
                 For Each strEmailGlobal In globalEmail
                     ' Destination-wide e-mails are added after all contacts, on the same
                     ' connection mode.
-                    InsertAddressBookGlobalEmail(shipToID, strEmailGlobal(0), strEmailGlobal(1), strEmailGlobal(2), trans)
+                    If Not InsertAddressBookGlobalEmail(shipToID, strEmailGlobal(0), strEmailGlobal(1), strEmailGlobal(2), trans) Then Return False
                 Next
 
                 log.Debug("Successfully inserted all Address Book relations")
