@@ -784,8 +784,6 @@ Partial Public Class CData
                 If Not GetUSPSCertifiedFormsConfigType() = 1 Then
                     configType = 0
                 End If
-            Else
-                configType = 2
             End If
 
             'Create the query string
