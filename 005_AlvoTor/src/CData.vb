@@ -153,16 +153,16 @@ Partial Public Class CData
             ' BuildConnectionString drops the user and password.
             _integratedSecurity = Regex.IsMatch(connFileChars, "Integrated Security=SSPI", RegexOptions.IgnoreCase)
             For i = 0 To connParts.Length - 1
-                ' Contains is case-sensitive while Regex.Replace below ignores case, so "data
-                ' source=" is skipped here. The first matching key in this ElseIf chain wins for
-                ' each part. Values are not trimmed, unlike the property setters.
-                If connParts(i).Contains("Data Source=") Then
+                ' Keys are matched ignoring case, as Regex.Replace below does. The first matching
+                ' key in this ElseIf chain wins for each part. Values are not trimmed, unlike the
+                ' property setters.
+                If Regex.IsMatch(connParts(i), "Data Source=", RegexOptions.IgnoreCase) Then
                     _dataSource = Regex.Replace(connParts(i), "Data Source=", String.Empty, RegexOptions.IgnoreCase)
-                ElseIf connParts(i).Contains("Initial Catalog=") Then
+                ElseIf Regex.IsMatch(connParts(i), "Initial Catalog=", RegexOptions.IgnoreCase) Then
                     _catalog = Regex.Replace(connParts(i), "Initial Catalog=", String.Empty, RegexOptions.IgnoreCase)
-                ElseIf connParts(i).Contains("User ID=") Then
+                ElseIf Regex.IsMatch(connParts(i), "User ID=", RegexOptions.IgnoreCase) Then
                     _user = Regex.Replace(connParts(i), "User ID=", String.Empty, RegexOptions.IgnoreCase)
-                ElseIf connParts(i).Contains("Password=") Then
+                ElseIf Regex.IsMatch(connParts(i), "Password=", RegexOptions.IgnoreCase) Then
                     _password = Regex.Replace(connParts(i), "Password=", String.Empty, RegexOptions.IgnoreCase)
                 End If
             Next
@@ -240,13 +240,14 @@ Partial Public Class CData
     End Sub
     Public Sub RollBackTransaction()
         Try
-            ' This needs BeginTransaction to have run first. DisposeTransaction is reached only if
-            ' Rollback returns normally.
+            ' This needs BeginTransaction to have run first. DisposeTransaction runs whether or
+            ' not Rollback returns normally.
             _sqlTransaction.Rollback()
-            DisposeTransaction()
         Catch ex As Exception
             log.Error("CData.RollBackTransaction", ex)
             Throw
+        Finally
+            DisposeTransaction()
         End Try
     End Sub
     Public Sub CommitTransaction()
