@@ -223,6 +223,9 @@ Public Class CEmail
                 email.Dispose()
                 email = Nothing
             End If
+            If smtp IsNot Nothing Then
+                smtp.Dispose()
+            End If
             smtp = Nothing
         End Try
     End Sub
