@@ -111,6 +111,11 @@ Public Class CSecurity
         Catch ex As Exception
             log.Error("CSecurity.LogIn", ex)
             Throw
+        Finally
+            If dtr IsNot Nothing Then
+                dtr.Close()
+                dtr = Nothing
+            End If
         End Try
     End Function
     Private Function CreateNewUser(ByVal userName As String, ByVal userPassword As String) As Boolean
@@ -183,6 +188,11 @@ Public Class CSecurity
         Catch ex As Exception
             log.Error("CSecurity.DoesUserHaveProfile", ex)
             Throw
+        Finally
+            If dtr IsNot Nothing Then
+                dtr.Close()
+                dtr = Nothing
+            End If
         End Try
     End Function
 
