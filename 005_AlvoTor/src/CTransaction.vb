@@ -155,6 +155,13 @@ Public Class CTransaction
             ' record.
             Return False
         Finally
+            If xtw IsNot Nothing Then
+                Try
+                    xtw.Close()
+                Catch closeEx As Exception
+                    log.Error("CTransaction.WriteRTSTransXML", closeEx)
+                End Try
+            End If
             xtw = Nothing
         End Try
 
