@@ -143,8 +143,9 @@ Public Class CConnectionMgr
                 Throw sqlException
             Catch ex As System.Exception
                 exp = ex
+                _error.LogError(exp, System.Diagnostics.EventLogEntryType.Error, False)
                 Throw New Exception("An error has occurred while processing your request." & vbNewLine & _
-                                   "Please try again or check the event viewer for additional information.")
+                                   "Please try again or check the event viewer for additional information.", exp)
             End Try
 
         Finally
@@ -337,6 +338,7 @@ Public Class CConnectionMgr
                 End If
             End If
 
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regSetting = Nothing
 
@@ -381,7 +383,7 @@ Public Class CConnectionMgr
         Try
 
 
-            _mapping.LoadServerTableSchemaTreeNode(treeViewNode, tableName.Trim)
+            Return _mapping.LoadServerTableSchemaTreeNode(treeViewNode, tableName.Trim)
 
         Catch ex As System.Exception
             log.Error("CConnectionMgr.GetTableSchemaNodes", ex)
