@@ -106,9 +106,9 @@ Public Class CExisting
             RaiseEvent TreeViewLoaded()
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
-            ' The original exception is kept only in the log. The thrown message has no inner
-            ' exception.
-            Throw New Exception("An error has occurred while processing your request." & vbNewLine & _
+            ' The original exception is kept only in the log. The shown message has no exception
+            ' details.
+            MessageBox.Show("An error has occurred while processing your request." & vbNewLine & _
                                      "Please try again or check the event viewer for additional information.")
         End Try
     End Sub
