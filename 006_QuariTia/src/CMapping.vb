@@ -99,8 +99,21 @@ Public Class CMapping
 
         '// Start the Server data load.  This will spawn an additional thread that
         '// will return control to the main application thread.
-        delServer.BeginInvoke(treeView, tableName, Nothing, delServer)
+        delServer.BeginInvoke(treeView, tableName, AddressOf Me.LoadServerTablesColumnsCompleted, New Object() {delServer, treeView})
 
+    End Sub
+
+    Private Sub LoadServerTablesColumnsCompleted(ByVal result As IAsyncResult)
+        Dim state As Object() = CType(result.AsyncState, Object())
+        Dim treeView As TreeView = CType(state(1), TreeView)
+        Try
+            CType(state(0), LoadServerTablesColumnsDelegate).EndInvoke(result)
+        Catch ex As Exception
+            log.Error("CMapping.LoadServerTablesColumns", ex)
+            If Not treeView.IsDisposed Then
+                treeView.BeginInvoke(New MethodInvoker(AddressOf treeView.Nodes.Clear))
+            End If
+        End Try
     End Sub
 
     Public Function IsTranslatableField(ByVal mcmTableName As String, ByVal mcmColumnName As String, Optional ByVal export As Boolean = False) As Boolean
@@ -169,12 +182,12 @@ Public Class CMapping
 
             '//attempt to build the selected table
             Try
-                GetSchemaNodes(tableName, currentDataAccess.GetTableSchema(tableName), tableNode)
+                Return GetSchemaNodes(tableName, currentDataAccess.GetTableSchema(tableName), tableNode)
             Catch ex As Exception
                 log.Error("CMapping.LoadServerTableSchemaTreeNode", ex)
                 _error.LogError(ex, EventLogEntryType.Error, False)
             End Try
-            ' Every path returns False. Failures from the schema read are logged and not rethrown.
+            ' Failures from the schema read are logged and not rethrown, and False is returned.
             Return False
         Catch ex As Exception
             log.Error("CMapping.LoadServerTableSchemaTreeNode", ex)
@@ -216,7 +229,13 @@ Public Class CMapping
             If collection(0).InvokeRequired Then
                 Dim d As New LoadMCMTablesColumnsDelegate(AddressOf Me.LoadMCMTablesColumnsThread)
                 '// Invoke the delegate to perform the same task.
-                collection(0).Invoke(d, New Object() {collection})
+                ' The error was already logged on the UI thread. It is not passed on here because
+                ' this plain worker thread has no handler above it.
+                Try
+                    collection(0).Invoke(d, New Object() {collection})
+                Catch ex As Exception
+                    log.Error("CMapping.LoadMCMTablesColumnsThread", ex)
+                End Try
                 Return
             End If
 
@@ -233,9 +252,8 @@ Public Class CMapping
                     If mcmAction.Tables(0).Rows.Count > 0 Then
                         For Each row As DataRow In mcmAction.Tables(0).Rows
                             tableParameters = New ArrayList
-                            ' GetMCMColumns returns Nothing for a view with no schema rows.
-                            ' LoadMCMTreeNode then fails on it, and the whole load ends in the
-                            ' generic error below.
+                            ' GetMCMColumns returns Nothing for a view with no schema rows, and
+                            ' such a table is added with no columns.
                             mcmTreeView = GetMCMColumns(row.Item("Map_View_VC").ToString)
                             tableName = CStr(row.Item("Map_Table_VC"))
                             tableParameters.Add("TABLE")
@@ -248,7 +266,9 @@ Public Class CMapping
                             tableNode.Tag = tableParameters
                             tableNode.ImageIndex = 1
 
-                            LoadMCMTreeNode(tableNode, mcmTreeView)
+                            If Not mcmTreeView Is Nothing Then
+                                LoadMCMTreeNode(tableNode, mcmTreeView)
+                            End If
 
                             eventActionNode.Nodes.Add(tableNode)
                         Next
@@ -321,12 +341,15 @@ Public Class CMapping
                 collection(0).Nodes.Add(tableNode)
                 collection(0).Nodes(0).Toggle()
                 '// Expand any children of the toplevel node associated with a specific table
-                If collection(3) <> "" Then
-                    ' This assumes the named table produced a node. If no table with columns
-                    ' matched, the index throws and the generic error below is raised.
+                If collection(3) <> "" AndAlso collection(0).nodes(0).nodes.Count > 0 Then
+                    ' Only expanded when the named table produced a node; a table with no
+                    ' columns gets none.
                     collection(0).nodes(0).nodes(0).Toggle()
                 End If
             End If
+
+            ' Raised once, on the UI thread, after the tree has loaded.
+            RaiseEvent MCMThreadFinished()
 
         Catch ex As Exception
             '// Trap the error 
@@ -336,10 +359,6 @@ Public Class CMapping
             "Please try again or check the event viewer for additional information.")
 
         Finally
-            ' Finally also runs after the Return that follows Invoke, so this event is raised on
-            ' the worker thread as well as on the UI thread, and it is raised after a failure too.
-            RaiseEvent MCMThreadFinished()
-
             If Not mcmTreeView Is Nothing Then
                 mcmTreeView.Dispose()
             End If
@@ -449,7 +468,7 @@ Public Class CMapping
                         'should check for an AS400, and convert the tables for that connection also
                         'also check for an Excel connection (filter may be used there also)
                         If odbcSyntax.AS400ODBC Then
-                            dvServerTables.RowFilter = "TABLE_SCHEM = '" & odbcSyntax.iSeriesDatabase.Trim & "' AND TABLE_TYPE = 'TABLE' OR TABLE_TYPE = 'VIEW'"
+                            dvServerTables.RowFilter = "TABLE_SCHEM = '" & odbcSyntax.iSeriesDatabase.Trim & "' AND (TABLE_TYPE = 'TABLE' OR TABLE_TYPE = 'VIEW')"
                         ElseIf odbcSyntax.ExcelODBC Then
                             dvServerTables.RowFilter = "TABLE_TYPE = 'SYSTEM TABLE' OR TABLE_TYPE = 'TABLE'"
                         Else
@@ -492,9 +511,9 @@ Public Class CMapping
             Next
 
             'if filtering on table, we want to do the whole schema so the add column button works
-            If tableName.Trim <> "" Then
-                ' Nodes(0) assumes the filter matched a table. When it matched none, this throws,
-                ' the generic error below is raised and NoDataTablesFound is never reached.
+            If tableName.Trim <> "" AndAlso rootNode.Nodes.Count > 0 Then
+                ' Nodes(0) is used only when the filter matched a table. When it matched none,
+                ' NoDataTablesFound is raised below.
                 GetSchemaNodes(tableName, serverData.GetTableSchema(tableName), rootNode.Nodes(0))
             End If
 
@@ -503,7 +522,7 @@ Public Class CMapping
             treeView.Nodes(0).Toggle()
 
             'toggle the first table if necessary
-            If tableName.Trim <> "" Then
+            If tableName.Trim <> "" AndAlso rootNode.Nodes.Count > 0 Then
                 treeView.nodes(0).Nodes(0).Toggle()
             End If
 
@@ -684,7 +703,7 @@ Public Class CMapping
         Dim columnNode As TreeNode
 
 
-        ' Errors are swallowed and the function never sets a result, so it always returns False.
+        ' Errors are rethrown, and True is returned once every column is added.
         ' Columns added before a failure stay on the node.
         Try
 
@@ -708,8 +727,10 @@ Public Class CMapping
 
             Next
 
-        Catch ex As Exception
+            Return True
 
+        Catch ex As Exception
+            Throw
         End Try
 
     End Function
