@@ -70,12 +70,13 @@ Public Class CMessage
     Public Sub AddMessage(ByVal message As String, ByVal type As MessageType)
         Try
             If _xmlActionStarted Then
+                ' A Nothing message throws here, before anything is written; the Catch drops that message only.
+                Dim text As String = message.Trim()
                 With _xmlMsgWriter
                     .WriteStartElement("Message")
                     ' Writes the enum name, such as "Warning", not its number.
                     .WriteAttributeString("Type", type.ToString())
-                    ' A Nothing message throws here; the Catch drops that message only.
-                    .WriteElementString("String", message.Trim())
+                    .WriteElementString("String", text)
                     .WriteEndElement()
                 End With
             End If
