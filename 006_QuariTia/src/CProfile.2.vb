@@ -61,6 +61,8 @@ Partial Public Class CProfile
             ' match those four columns. An empty table sends nothing.
             adapater.Update(data, "TranslationsTable")
 
+            Return True
+
         Catch ex As Exception
             ' The exception is rethrown unchanged and, unlike the other methods here, is not
             ' logged, so the caller must report it.
@@ -200,6 +202,11 @@ Partial Public Class CProfile
             If cmd IsNot Nothing Then cmd.Dispose()
             If data IsNot Nothing Then data.Dispose()
             If adapter IsNot Nothing Then adapter.Dispose()
+            If newConnection IsNot Nothing Then
+                newConnection.Close()
+                newConnection.Dispose()
+                newConnection = Nothing
+            End If
         End Try
 
     End Function
@@ -232,6 +239,8 @@ Partial Public Class CProfile
 
             'Issue the query
             cmd.ExecuteNonQuery()
+
+            Return True
 
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
@@ -327,6 +336,8 @@ Partial Public Class CProfile
 
             'Issue the query
             cmd.ExecuteNonQuery()
+
+            Return True
 
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
@@ -672,6 +683,8 @@ Partial Public Class CProfile
             'Issue the query
             cmd.ExecuteNonQuery()
 
+            Return True
+
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
             Throw New Exception("An error has occurred while processing your request." & vbCrLf & _
@@ -764,6 +777,8 @@ Partial Public Class CProfile
             'Issue the query
             cmd.ExecuteNonQuery()
 
+            Return True
+
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
             Throw New Exception("An error has occurred while processing your request." & vbCrLf & _
@@ -838,6 +853,8 @@ Partial Public Class CProfile
             cmd.Parameters("@id").Value = Assigned_Action_ID
             'Issue the query
             cmd.ExecuteNonQuery()
+
+            Return True
 
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)

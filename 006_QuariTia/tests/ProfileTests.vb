@@ -58,7 +58,7 @@ Public Class CProfileTests
         Assert.Equal(2, exported.Tables("DI_Fields_Mapped_T").Rows.Count)
 
         p.BeginTransaction()
-        p.DeleteProfile()
+        Assert.True(p.DeleteProfile())
         p.CommitTransaction()
         Assert.Equal(0, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & copyID).Rows.Count)
         Assert.Equal(1, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & sourceID).Rows.Count)
