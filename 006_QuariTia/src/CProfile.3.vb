@@ -449,6 +449,7 @@ Partial Public Class CProfile
 
     Catch ex As Exception
       _error.LogError(ex, EventLogEntryType.Error, False)
+      If _transaction IsNot Nothing AndAlso _transaction.Connection IsNot Nothing Then _transaction.Rollback()
       Throw New Exception("An error has occurred while processing your request." & _
                           vbCrLf & "Please try again or check the event viewer for additional information.")
     Finally
@@ -496,6 +497,7 @@ Partial Public Class CProfile
 
     Catch ex As Exception
       _error.LogError(ex, EventLogEntryType.Error, False)
+      If _transaction IsNot Nothing AndAlso _transaction.Connection IsNot Nothing Then _transaction.Rollback()
       Throw New Exception("An error has occurred while processing your request." & _
                           vbCrLf & "Please try again or check the event viewer for additional information.")
     Finally
