@@ -225,7 +225,7 @@ Partial Public Class CProfile
 
     ''' <summary>
     ''' Import uses the profile's own connection DSN and provider type; export always uses SQL
-    ''' client syntax. Any other SQLType, or an error in the constructor, yields Nothing.
+    ''' client syntax. Any other SQLType yields Nothing; an error in the constructor is rethrown.
     ''' </summary>
     Private Function GetSyntaxObject(ByVal sqlType As CProfile.SQLType) As CSyntax
         Dim returnObject As CSyntax = Nothing
@@ -239,7 +239,7 @@ Partial Public Class CProfile
             End Select
             Return returnObject
         Catch
-            Return Nothing
+            Throw
         Finally
             ' Clearing the local in Finally does not change the value already chosen by Return.
             returnObject = Nothing
