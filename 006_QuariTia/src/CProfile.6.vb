@@ -165,6 +165,8 @@ Partial Public Class CProfile
                     .DI_Relationships_T.Merge(.DI_Relationships_T_Changes, False)
                 End If
             End With
+
+            Return True
         Catch ex As Exception
             Throw
         End Try
@@ -177,13 +179,16 @@ Partial Public Class CProfile
                 If .DI_Relationships_T_Final_Changes IsNot Nothing Then
                     .DI_Relationships_T.Merge(.DI_Relationships_T_Final_Changes, False)
                     ' The final snapshot is merged into both the live table and the first
-                    ' snapshot, so the snapshot stays in step with what was merged. This requires
-                    ' DI_Relationships_T_Changes to still be non-null whenever the final snapshot
-                    ' is.
-                    .DI_Relationships_T_Changes.Merge(.DI_Relationships_T_Final_Changes, False)
+                    ' snapshot, so the snapshot stays in step with what was merged. When there
+                    ' is no first snapshot, only the live table receives the final changes.
+                    If .DI_Relationships_T_Changes IsNot Nothing Then
+                        .DI_Relationships_T_Changes.Merge(.DI_Relationships_T_Final_Changes, False)
+                    End If
                 End If
 
             End With
+
+            Return True
         Catch ex As Exception
             Throw
         End Try
@@ -236,6 +241,8 @@ Partial Public Class CProfile
                 End If
 
             End With
+
+            Return True
         Catch ex As Exception
             Throw
         End Try
@@ -247,13 +254,16 @@ Partial Public Class CProfile
 
                 If .DI_Column_Translations_T_Final_Changes IsNot Nothing Then
                     .DI_Column_Translations_T.Merge(.DI_Column_Translations_T_Final_Changes, False)
-                    ' As with relationships, both the live table and the first snapshot get the
-                    ' final changes, and DI_Column_Translations_T_Changes must still be non-null
-                    ' here.
-                    .DI_Column_Translations_T_Changes.Merge(.DI_Column_Translations_T_Final_Changes, False)
+                    ' As with relationships, both the live table and the first snapshot, when
+                    ' there is one, get the final changes.
+                    If .DI_Column_Translations_T_Changes IsNot Nothing Then
+                        .DI_Column_Translations_T_Changes.Merge(.DI_Column_Translations_T_Final_Changes, False)
+                    End If
                 End If
 
             End With
+
+            Return True
         Catch ex As Exception
             Throw
         End Try
@@ -518,7 +528,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -540,7 +550,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -565,7 +575,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -585,7 +595,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -605,7 +615,7 @@ Partial Public Class CProfile
                 End If
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -664,7 +674,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -685,7 +695,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -707,7 +717,7 @@ Partial Public Class CProfile
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
