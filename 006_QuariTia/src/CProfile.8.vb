@@ -16,7 +16,7 @@ Partial Public Class CProfile
     ''' Builds one result row per row of resultsTable. Each entry of _colArrayList is paired by
     ''' position with selectRow(count), so the column order of resultsTable must match
     ''' _colArrayList. Returns False if a column script fails. Any other exception also leaves the
-    ''' result False, with nothing logged.
+    ''' result False, and the error is logged.
     ''' </summary>
     Private Function LoadFinalResultsDataTableValues(ByRef finalResultsTable As DataTable, ByVal resultsTable As DataTable) As Boolean
 
@@ -149,9 +149,11 @@ Partial Public Class CProfile
                     'copy fixed values to a result row
                     For Each fixedRow As DataRow In _dataCache.DI_Fixed_Value_T.Rows
                         For Each dr As DataRow In _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " & fixedRow("FM_ID"))
-                            ' Each fixed-value mapping gets its own row here. With three fixed
-                            ' values, three rows are added, each with a single column set.
-                            row = finalResultsTable.NewRow
+                            ' All fixed-value mappings share one row here. With three fixed
+                            ' values, one row is added with three columns set.
+                            If row Is Nothing Then
+                                row = finalResultsTable.NewRow
+                            End If
 
                             If Action_ID = ActionType.DBSelect Then
                                 If hasColumnTranslation Then
@@ -167,15 +169,19 @@ Partial Public Class CProfile
                                 End If
                             End If
 
-                            finalResultsTable.Rows.Add(row)
                         Next
                     Next
+
+                    If row IsNot Nothing Then
+                        finalResultsTable.Rows.Add(row)
+                    End If
                 End If
             End If
 
             returnValue = True
 
         Catch ex As Exception
+            _log.Error("An error occurred while loading final results table values.", ex)
 
         Finally
 
