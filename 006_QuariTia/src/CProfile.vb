@@ -625,6 +625,7 @@ Partial Public Class CProfile
             cmd.Transaction = _transaction
             cmd.Parameters("@id").Value = Assigned_Action_ID
             cmd.ExecuteNonQuery()
+            Return True
         Catch ex As Exception
             _error.LogError(ex, EventLogEntryType.Error, False)
             Throw New Exception("An error has occurred while processing your request." & vbCrLf & "Please try again or check the event viewer for additional information.")
