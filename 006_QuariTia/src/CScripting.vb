@@ -14,7 +14,6 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class CScripting
 #Region "   Class level variables"
-    Private Const INTERFACES_DLL_DIR As String = "C:\PRIVARIA Intl\Dlls\EnhancedDBI\Interfaces.dll"
     Private _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(CScripting))
     Private _classStaticImports As String = ""
     Private _className As String = ""
@@ -82,8 +81,8 @@ Public Class CScripting
                                      ByRef scriptObject As Object) As Boolean
 
         Try
-            Dim libPath As String = (INTERFACES_DLL_DIR)
-            ' The script is compiled against the Interfaces.dll at the fixed path. The casts below
+            Dim libPath As String = GetType(CInterfaces.IData).Assembly.Location
+            ' The script is compiled against the Interfaces.dll this process has loaded. The casts below
             ' succeed only if the runtime resolves that reference to the same interface types the
             ' caller uses.
             scriptResults = CompileScript(scriptSource, libPath, Languages.VB)

@@ -110,8 +110,7 @@ End Class
 ''' Mono 6.8 with MONO_IOMAP=all, opening C:\X\y maps to the folders C:/X/ while File.Exists looks
 ''' for the literal name, so each path is laid down as folders plus a link of the literal name.
 ''' The connection file is App_Data\MCMG2.INI, not C:\MCMG2\MCMG2.INI, so only the path handed to
-''' CMDI and CProfile reaches the stand-in. The Interfaces.dll of this run sits where CScripting
-''' compiles scripts against it.
+''' CMDI and CProfile reaches the stand-in.
 ''' </summary>
 <Collection("Databases")>
 Public MustInherit Class EdbiScratch
@@ -129,7 +128,6 @@ Public MustInherit Class EdbiScratch
         Environment.CurrentDirectory = Dir
         Put(IniPath, db.IniText)
         MakeDir(EdbiDir & "Results\")
-        Put(EdbiDir & "Interfaces.dll", Nothing, GetType(Interfaces.CInterfaces).Assembly.Location)
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "log4net.xml"), Path.Combine(Dir, "log4net.xml"))
     End Sub
 

@@ -98,7 +98,7 @@ Public Class CProfileTests
     End Sub
 End Class
 
-''' <summary>Scripts compiled by CScripting against the Interfaces.dll at the engine's path.</summary>
+''' <summary>Scripts compiled by CScripting against the Interfaces.dll the engine has loaded.</summary>
 Public Class CScriptingTests
     Inherits EdbiScratch
 
