@@ -519,20 +519,23 @@ Public Class CServerData
 
     Public Sub BeginTransaction()
         Try
+            If Not _connection Is Nothing Then _connection.Dispose()
             _connection = CType(EstablishConnection(), SqlConnection)
-            ' Errors here are logged and not rethrown, so the caller gets no exception. A failed
+            ' Errors here are logged and rethrown, so the caller gets the exception. A failed
             ' start leaves _transaction as it was; with no earlier transaction, a later Commit or
             ' Rollback throws NullReferenceException.
             _transaction = _connection.BeginTransaction()
         Catch ex As Exception
             _log.Error("CServerData.BeginTransaction", ex)
+            Throw
         End Try
     End Sub
 
     Public Sub CommitTransaction()
         Try
-            ' Commit does not close _connection or clear these fields.
+            ' Commit closes _connection and clears these fields.
             _transaction.Commit()
+            _connection.Dispose() : _connection = Nothing : _transaction = Nothing
         Catch ex As Exception
             _log.Error("CServerData.CommitTransaction", ex)
             Throw
@@ -542,6 +545,7 @@ Public Class CServerData
     Public Sub RollBackTransaction()
         Try
             _transaction.Rollback()
+            _connection.Dispose() : _connection = Nothing : _transaction = Nothing
         Catch ex As Exception
             _log.Error("CServerData.RollBackTransaction", ex)
             Throw
@@ -614,7 +618,8 @@ Public Class CServerData
         Finally
             If Not sqlDataAdapter Is Nothing Then : sqlDataAdapter.Dispose() : sqlDataAdapter = Nothing : End If
             If Not sqlCommandBuilder Is Nothing Then : sqlCommandBuilder.Dispose() : sqlCommandBuilder = Nothing : End If
-            'DO NOT CLOSE CONNECTION AS MENTIONED ABOVE (see Commit Transaction)
+            If Not connection Is Nothing Then : connection.Dispose() : connection = Nothing : End If
+            'DO NOT CLOSE A CONNECTION PASSED IN AS MENTIONED ABOVE (see Commit Transaction)
         End Try
     End Sub
 #End Region
