@@ -289,6 +289,7 @@ Public Class CSyntax
 
             ' The same test is repeated against the machine-wide DSN list. It is reached only if
             ' the user entry is missing or did not match.
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -374,6 +375,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -463,6 +465,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -554,6 +557,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -633,6 +637,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -705,6 +710,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -775,6 +781,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
@@ -840,6 +847,7 @@ Public Class CSyntax
 
             End If
 
+            If Not odbcIniKey Is Nothing Then odbcIniKey.Close()
             odbcIniKey = Nothing
             localMachineRegistryKey = Registry.LocalMachine
             odbcIniKey = localMachineRegistryKey.OpenSubKey(dsnRegistryKey)
