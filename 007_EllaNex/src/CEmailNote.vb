@@ -1041,7 +1041,7 @@ Option Explicit On
     Public Function QuickiG2EMail(ByVal iShipDelv As Integer, ByVal strBody As String) As Boolean
         Dim sFrom As String
         Dim sTo As String
-        Dim smtpClient As System.Net.Mail.SmtpClient
+        Dim smtpClient As System.Net.Mail.SmtpClient = Nothing
         '- Build the Email contents
 
         If (LoadEmailPbag() = False) Then
@@ -1105,6 +1105,8 @@ Option Explicit On
             '- Clean Up
             QuickiG2EMail = False
             Exit Function
+        Finally
+            If smtpClient IsNot Nothing Then smtpClient.Dispose()
         End Try
 
         QuickiG2EMail = True
@@ -1119,7 +1121,7 @@ Option Explicit On
 
         Dim mailMyMail As System.Net.Mail.MailMessage
         Dim sTo As String
-        Dim smtpSmtpMail As System.Net.Mail.SmtpClient
+        Dim smtpSmtpMail As System.Net.Mail.SmtpClient = Nothing
 
         If LoadEmailPbag() = False Then
             HTMLG2Email = False
@@ -1149,10 +1151,15 @@ Option Explicit On
             End If
 
             ' If BuildHTMLBody fails, it logs the error and returns an empty string, and the
-            ' message is still sent with an empty body.
+            ' message is then not sent.
             .Body = BuildHTMLBody(iShipDelv)
             .IsBodyHtml = True
         End With
+        If mailMyMail.Body = "" Then
+            mailMyMail.Dispose()
+            HTMLG2Email = False
+            Exit Function
+        End If
         Try
             smtpSmtpMail = New System.Net.Mail.SmtpClient(SMTPHost, SMTPPort)
             ' Same SSL and credential rule as in QuickiG2EMail; keep the two in step.
@@ -1180,6 +1187,9 @@ Option Explicit On
             '- Clean Up
             HTMLG2Email = False
             Exit Function
+        Finally
+            If smtpSmtpMail IsNot Nothing Then smtpSmtpMail.Dispose()
+            mailMyMail.Dispose()
         End Try
 
         HTMLG2Email = True
@@ -1646,7 +1656,7 @@ Option Explicit On
                 '- Email Header
                 strBody = EmailHeader()
                 '- Email Logo
-                strBody = strBody & EmailLogo(Me.LogoShipped())
+                If UseLogoShipped() Then strBody = strBody & EmailLogo(Me.LogoShipped())
                 '- Subheader
                 strBody = strBody & SubHeader(Trim(HeaderShipped()))
                 '-- Do they want to include an additional header line
@@ -1662,7 +1672,7 @@ Option Explicit On
                     AddressInfo(Addr1()) & _
                     AddressInfo(Addr2()) & _
                     AddressInfo(Addr3()) & _
-                    AddressInfo(Trim(City()) & "," & Trim(State()) & " " & Trim(ZipCode())) & _
+                    AddressInfo(Trim(City()) & If(Trim(City()) = "", "", ",") & Trim(State()) & " " & Trim(ZipCode())) & _
                     ETracking(TrackingNum(), EstDeliveryDate(), ActualDeliveryDate(), SignedBy(), CarrierCode())
                 Else
                     ' With the ship-to flag off, the attention line is passed blank and no address
@@ -1723,7 +1733,7 @@ Option Explicit On
                 '- Email Header
                 strBody = EmailHeader()
                 '- Email Logo
-                strBody = strBody & EmailLogo(Me.LogoDelivered)
+                If UseLogoDelivered() Then strBody = strBody & EmailLogo(Me.LogoDelivered)
                 '- Subheader
                 strBody = strBody & SubHeader(Trim(HeaderDelivered()))
                 '-- Do they want to include an additional header line
@@ -1738,7 +1748,7 @@ Option Explicit On
                     AddressInfo(Addr1()) & _
                     AddressInfo(Addr2()) & _
                     AddressInfo(Addr3()) & _
-                    AddressInfo(Trim(City()) & "," & Trim(State()) & " " & Trim(ZipCode())) & _
+                    AddressInfo(Trim(City()) & If(Trim(City()) = "", "", ",") & Trim(State()) & " " & Trim(ZipCode())) & _
                     ETracking(TrackingNum(), EstDeliveryDate(), ActualDeliveryDate(), SignedBy(), CarrierCode())
                 Else
                     strBody = strBody & StaticBody(PackageID(), ShipDate(), Trim(ClassOfService()), "") & _
@@ -1799,7 +1809,7 @@ Option Explicit On
             Dim ErrLog As New CErrorLog
             ErrLog.ErrorMsgLog("BuildHTMLBody", "CEmailNote", ex.Message, ex.StackTrace)
             ErrLog = Nothing
-            ' The caller still sends the mail when this returns empty.
+            ' The caller does not send the mail when this returns empty.
             BuildHTMLBody = ""
             Exit Function
         End Try
