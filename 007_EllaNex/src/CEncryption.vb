@@ -36,7 +36,7 @@ Public Class CEncryption
         Try
             b_AES = New clsAESV2(clsAESV2.KeySize.Bits128, PASSWORD)
             value = b_AES.Decrypt(data)
-            substr = InStr(value, vbNullChar)
+            substr = InStr(value.Trim, vbNullChar)
             If substr > 0 Then
                 DecryptData = Left(value.Trim, substr - 1)
             Else
