@@ -11,10 +11,11 @@ Class CErrorLog
             Dim strOutput As String
             strOutput = "-----------------------------------------------" & vbNewLine & "Date: " & Now & vbNewLine & "Function: " & strFunction & vbNewLine & "Module: " & strModule & vbNewLine & _
             "Message: " & strMessage & vbNewLine & "Trace: " & strStackTrace & vbNewLine
-            Dim logWriter As StreamWriter = File.AppendText("C:\PRIVARIA Intl\ErrorLog\G2\Error.txt")
-            logWriter.Write(strOutput)
-            logWriter.Flush()
-            logWriter.Close()
+            Using logWriter As StreamWriter = File.AppendText("C:\PRIVARIA Intl\ErrorLog\G2\Error.txt")
+                logWriter.Write(strOutput)
+                logWriter.Flush()
+                logWriter.Close()
+            End Using
         Catch ex As Exception
             'Eat up all the errors.
         End Try
