@@ -46,9 +46,9 @@ Public Class CG2AddressBook
     ''' This is the only security setting used when IntegratedSecurity is True.
     ''' </summary>
     Private _security As String = "Integrated Security=SSPI"
-    Private _dataSource As String = ""
-    Private _catalog As String = ""
-    Private _user As String = ""
+    Private _dataSource As String = "Data Source="
+    Private _catalog As String = "Initial Catalog="
+    Private _user As String = "User ID="
     Private _password As String = ""
 
     '***************************************
@@ -250,12 +250,11 @@ Public Class CG2AddressBook
     ''' starts with "US", so a second call leaves it alone.
     ''' </summary>
     Private Sub TestForUSTerritory()
-        ' A blank country leaves the entry unchanged, and this guard must come before the
-        ' Substring call below.
+        ' A blank country leaves the entry unchanged.
         If _shipToCountry.Trim = String.Empty Then Exit Sub
         ' The prefix test is case-sensitive. The ShipTo_Country setter upper-cases its input, so a
         ' value set through it, such as "us", still matches.
-        If _shipToCountry.Trim.Substring(0, 2) <> "US" Then Exit Sub
+        If Not _shipToCountry.Trim.StartsWith("US", StringComparison.Ordinal) Then Exit Sub
         ' The state is trimmed and upper-cased only for this comparison. Any state not listed
         ' leaves the country as it was.
         Select Case _shipToState.Trim.ToUpper
@@ -1297,8 +1296,13 @@ Public Class CG2AddressBook
             If _shipToAttentionName.Length > 50 Then _shipToAttentionName = _shipToAttentionName.Substring(0, 50)
             If _shipToCountry.Length > 50 Then _shipToCountry = _shipToCountry.Substring(0, 50)
             ' The phone, extension, fax, tax ID and available-to name setters accept Nothing
-            ' without conversion. These fields must hold a string by this point because their
-            ' Length is read.
+            ' without conversion. Nothing is replaced with empty text here before their Length is
+            ' read.
+            If _shipToPhoneNumber Is Nothing Then _shipToPhoneNumber = String.Empty
+            If _shipToPhoneExtension Is Nothing Then _shipToPhoneExtension = String.Empty
+            If _shipToFaxNumber Is Nothing Then _shipToFaxNumber = String.Empty
+            If _shipToTaxID Is Nothing Then _shipToTaxID = String.Empty
+            If _shipToAvailToName Is Nothing Then _shipToAvailToName = String.Empty
             If _shipToPhoneNumber.Length > 25 Then _shipToPhoneNumber = _shipToPhoneNumber.Substring(0, 25)
             If _shipToPhoneExtension.Length > 25 Then _shipToPhoneExtension = _shipToPhoneExtension.Substring(0, 25)
             If _shipToFaxNumber.Length > 25 Then _shipToFaxNumber = _shipToFaxNumber.Substring(0, 25)
