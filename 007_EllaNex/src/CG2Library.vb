@@ -249,7 +249,7 @@ Public Class CG2Library
             If strResponse.Contains("Product: Generation 2 Family") = True Then
                 ' ok good we did get to the web site and found G2 is listed on the site,
                 ' now read the version listed for it
-                Dim g2Products As String = strResponse.Substring(strResponse.IndexOf("Product: Generation 2 Family", 200))
+                Dim g2Products As String = strResponse.Substring(strResponse.IndexOf("Product: Generation 2 Family"))
                 strLatestVersion = g2Products.Substring(g2Products.IndexOf("Version") + 8, 8).Trim().Replace(".", "")
                 Return 4
             End If
