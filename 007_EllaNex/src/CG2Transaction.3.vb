@@ -1194,10 +1194,10 @@ Partial Public Class CG2Transaction
             Return CStr(_upsQVSubjectCode)
         End Get
         Set(ByVal value As String)
-            ' CInt raises InvalidCastException for text that is not numeric, including an empty
-            ' string, so only Nothing is handled here. CInt also rounds fractions to the nearest
+            ' Text that is not numeric, including an empty string, is treated like Nothing and
+            ' stores 0. CInt also rounds fractions to the nearest
             ' even number, so "2.5" stores 2 and "3.5" stores 4.
-            If (value IsNot Nothing) Then
+            If (value IsNot Nothing) AndAlso IsNumeric(value) Then
                 _upsQVSubjectCode = CInt(value)
             Else
                 ' Nothing maps to 0, not to empty. The getter then returns "0", so a caller cannot
