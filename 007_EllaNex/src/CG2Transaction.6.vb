@@ -313,7 +313,7 @@ Partial Public Class CG2Transaction
                 .Add("@GlobalEmailAddress5", SqlDbType.VarChar, 50).Value = _globalEmailAddress5
                 .Add("@GlobalEmailEvent5", SqlDbType.SmallInt).Value = _globalEmailEvent5
                 .Add("@GlobalEmailName6", SqlDbType.VarChar, 50).Value = _globalEmailName6
-                .Add("@GlobalEmailAddress6 ", SqlDbType.VarChar, 50).Value = _globalEmailAddress6
+                .Add("@GlobalEmailAddress6", SqlDbType.VarChar, 50).Value = _globalEmailAddress6
                 .Add("@GlobalEmailEvent6", SqlDbType.SmallInt).Value = _globalEmailEvent6
                 .Add("@GlobalEmailName7", SqlDbType.VarChar, 50).Value = _globalEmailName7
                 .Add("@GlobalEmailAddress7", SqlDbType.VarChar, 50).Value = _globalEmailAddress7
