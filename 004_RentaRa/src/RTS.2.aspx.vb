@@ -490,7 +490,7 @@ Partial Public Class _Default
             log.Debug("Setting Non Delivery Days on calendar")
 
             Dim div As New HtmlGenericControl("div")
-            div.ID = "divNonDelivery"
+            div.ID = "divNonDelivery" & cell.ID
             div.Attributes.Add("style", "height:90%; width:100%; line-height:120px; text-align:center")
             Dim lbl As New Label
             lbl.Attributes.Add("style", "font-size:15px; font-weight:bold")

@@ -164,8 +164,12 @@ Public Class DefaultPageTests
         Assert.NotEqual("", Value(page, "txtSpecialServices"))
         Assert.Contains("window.open('http://127.0.0.1/forms/generateCertified_NP.aspx?UserID=certuser", Click(b, "btnPrintCertForm"))
         ' the best-way calendar, 4 lb shipped on a Tuesday: UPS 3 Day Select arrives on the Friday, no Saturday delivery;
-        ' a day's class picked as ProcessCalendarSelection posts it
-        page = Click(b, "btnBestWay", "txtLbs", "4", "txtShipDate", Date.Today.AddDays((9 - CInt(Date.Today.DayOfWeek)) Mod 7).ToString("MM/dd/yyyy"))
+        ' a day's class picked as ProcessCalendarSelection posts it; the next week's Wednesday and Thursday are both holidays
+        Dim shipDate As Date = Date.Today.AddDays((9 - CInt(Date.Today.DayOfWeek)) Mod 7)
+        For Each holiday As Date In {shipDate.AddDays(8), shipDate.AddDays(9)}
+            Execute(String.Format("INSERT INTO Best_Way_NonDelivery_Days_T VALUES ({0}, {1}, 'Stocktaking')", holiday.Month, holiday.Day))
+        Next
+        page = Click(b, "btnBestWay", "txtLbs", "4", "txtShipDate", shipDate.ToString("MM/dd/yyyy"))
         Assert.Contains("window.__act['mpeCalendar']; if (true)", page)
         Assert.Contains("SHIP DATE", page)
         Assert.Matches(">UPS UPS 3DS</td>(<td[^>]*>[^<]*</td>){9}<td[^>]*>0</td>", page)
