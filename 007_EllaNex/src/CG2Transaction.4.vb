@@ -24,9 +24,9 @@ Partial Public Class CG2Transaction
     ''' they stand. For example, "Data Source=SRV1" and "Initial Catalog=Ship" give "Data
     ''' Source=SRV1;Initial Catalog=Ship;Integrated Security=SSPI;".
     ''' </summary>
-    Private _dataSource As String = ""
-    Private _catalog As String = ""
-    Private _user As String = ""
+    Private _dataSource As String = "Data Source="
+    Private _catalog As String = "Initial Catalog="
+    Private _user As String = "User ID="
     Private _password As String = ""
 
     '/*** Main Table Data ***/
