@@ -29,15 +29,15 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 7
 
-        If Context.Cache("Acct2Sorting") IsNot Nothing Then
+        If Session("Acct2Sorting") IsNot Nothing Then
 
             ' The Sorting handler sets this flag to True and PageIndexChanging sets it to False.
             ' The flag is only read here, never cleared, so it keeps its last value across later
             ' binds.
-            If CBool(Context.Cache("Acct2Sorting")) Then
+            If CBool(Session("Acct2Sorting")) Then
                 ' CInt of a missing "Acct2Page" entry gives 0. A sort made before any page change
                 ' therefore returns the grid to the first page.
-                grdAcct2SearchResults.PageIndex = CInt(Context.Cache("Acct2Page"))
+                grdAcct2SearchResults.PageIndex = CInt(Session("Acct2Page"))
             End If
 
         End If
@@ -56,15 +56,15 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 6
 
-        If Context.Cache("Acct2Sorting") IsNot Nothing Then
+        If Session("Acct2Sorting") IsNot Nothing Then
 
             ' Reached only once a sort or page change has set the flag. A grid that has never been
             ' sorted or paged skips this whole block, including the row index record below.
-            If Not Context.Cache("Acct2Sorting") Then
+            If Not Session("Acct2Sorting") Then
 
-                If Context.Cache("Acct2NewSearch") IsNot Nothing Then
+                If Session("Acct2NewSearch") IsNot Nothing Then
 
-                    If CBool(Context.Cache("Acct2NewSearch")) Then
+                    If CBool(Session("Acct2NewSearch")) Then
                         ' ProcessFindAccount2 sets the new-search flag just before DataBind. A
                         ' fresh search always starts at the first row rather than at the page the
                         ' previous search was on.
@@ -74,7 +74,7 @@ Partial Public Class _Default
                 End If
 
                 ' Records the starting row actually requested, after any reset to 0 above.
-                Context.Cache("Acct2RowIndex") = e.Arguments.StartRowIndex
+                Session("Acct2RowIndex") = e.Arguments.StartRowIndex
 
             End If
 
@@ -107,7 +107,7 @@ Partial Public Class _Default
         log.Debug("RTS Page - grdAcct2SearchResults.Sorting")
 
         ' Read by odsAccount2_Selected to restore the stored page once the sorted rows are bound.
-        Context.Cache("Acct2Sorting") = True
+        Session("Acct2Sorting") = True
 
     End Sub
 
@@ -121,9 +121,9 @@ Partial Public Class _Default
 
         ' Marks this bind as a page change, so the Selecting handler applies its new-search check
         ' instead of the sort page restore.
-        Context.Cache("Acct2Sorting") = False
+        Session("Acct2Sorting") = False
         ' Kept for the Selected handler, which reapplies it on a later sort.
-        Context.Cache("Acct2Page") = e.NewPageIndex
+        Session("Acct2Page") = e.NewPageIndex
 
     End Sub
 
@@ -182,7 +182,7 @@ Partial Public Class _Default
 
         log.Debug("RTS Page - grdAcct3SearchResults.Sorting")
 
-        Context.Cache("Acct3Sorting") = True
+        Session("Acct3Sorting") = True
 
     End Sub
 
@@ -197,8 +197,8 @@ Partial Public Class _Default
 
         log.Debug("RTS Page - grdAcct3SearchResults.PageIndexChanging")
 
-        Context.Cache("Acct3Sorting") = False
-        Context.Cache("Acct3Page") = e.NewPageIndex
+        Session("Acct3Sorting") = False
+        Session("Acct3Page") = e.NewPageIndex
 
     End Sub
 
@@ -253,10 +253,10 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 7
 
-        If Context.Cache("Acct3Sorting") IsNot Nothing Then
+        If Session("Acct3Sorting") IsNot Nothing Then
 
-            If CBool(Context.Cache("Acct3Sorting")) Then
-                grdAcct3SearchResults.PageIndex = CInt(Context.Cache("Acct3Page"))
+            If CBool(Session("Acct3Sorting")) Then
+                grdAcct3SearchResults.PageIndex = CInt(Session("Acct3Page"))
             End If
 
         End If
@@ -275,19 +275,19 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 6
 
-        If Context.Cache("Acct3Sorting") IsNot Nothing Then
+        If Session("Acct3Sorting") IsNot Nothing Then
 
-            If Not Context.Cache("Acct3Sorting") Then
+            If Not Session("Acct3Sorting") Then
 
-                If Context.Cache("Acct3NewSearch") IsNot Nothing Then
+                If Session("Acct3NewSearch") IsNot Nothing Then
 
-                    If CBool(Context.Cache("Acct3NewSearch")) Then
+                    If CBool(Session("Acct3NewSearch")) Then
                         e.Arguments.StartRowIndex = 0
                     End If
 
                 End If
 
-                Context.Cache("Acct3RowIndex") = e.Arguments.StartRowIndex
+                Session("Acct3RowIndex") = e.Arguments.StartRowIndex
 
             End If
 
@@ -339,7 +339,7 @@ Partial Public Class _Default
                 End If
 
                 'New Search Flag
-                Context.Cache("Acct1NewSearch") = True
+                Session("Acct1NewSearch") = True
 
                 'Execute Search
                 log.Debug("Executing Account 1 search")
@@ -386,8 +386,8 @@ Partial Public Class _Default
             ' Always turns the flag back off, so later page changes and sorts on these results do
             ' not jump back to the first row. If an error struck before the flag was set, an
             ' earlier value is still cleared here.
-            If Not Context.Cache("Acct1NewSearch") Is Nothing Then
-                Context.Cache("Acct1NewSearch") = False
+            If Not Session("Acct1NewSearch") Is Nothing Then
+                Session("Acct1NewSearch") = False
             End If
 
         End Try
@@ -399,7 +399,7 @@ Partial Public Class _Default
 #Region "Methods - Account 2 Lookup..."
 
     ''' <summary>
-    ''' Account 2 copy of ProcessFindAccount1, using the Account 2 controls, data source and cache
+    ''' Account 2 copy of ProcessFindAccount1, using the Account 2 controls, data source and session
     ''' keys.
     ''' </summary>
     Private Sub ProcessFindAccount2()
@@ -422,7 +422,7 @@ Partial Public Class _Default
                 End If
 
                 'New Search Flag
-                Context.Cache("Acct2NewSearch") = True
+                Session("Acct2NewSearch") = True
 
                 'Execute Search
                 log.Debug("Executing Account 2 search")
@@ -460,8 +460,8 @@ Partial Public Class _Default
 
         Finally
             ' Turned off even after an error, so later paging keeps its position.
-            If Not Context.Cache("Acct2NewSearch") Is Nothing Then
-                Context.Cache("Acct2NewSearch") = False
+            If Not Session("Acct2NewSearch") Is Nothing Then
+                Session("Acct2NewSearch") = False
             End If
 
         End Try
@@ -473,7 +473,7 @@ Partial Public Class _Default
 #Region "Methods - Account 3 Lookup..."
 
     ''' <summary>
-    ''' Account 3 copy of ProcessFindAccount1, using the Account 3 controls, data source and cache
+    ''' Account 3 copy of ProcessFindAccount1, using the Account 3 controls, data source and session
     ''' keys.
     ''' </summary>
     Private Sub ProcessFindAccount3()
@@ -496,7 +496,7 @@ Partial Public Class _Default
                 End If
 
                 'New Search Flag
-                Context.Cache("Acct3NewSearch") = True
+                Session("Acct3NewSearch") = True
 
                 'Execute Search
                 log.Debug("Executing Account 3 search")
@@ -534,8 +534,8 @@ Partial Public Class _Default
 
         Finally
             ' Turned off even after an error, so later paging keeps its position.
-            If Not Context.Cache("Acct3NewSearch") Is Nothing Then
-                Context.Cache("Acct3NewSearch") = False
+            If Not Session("Acct3NewSearch") Is Nothing Then
+                Session("Acct3NewSearch") = False
             End If
 
         End Try
@@ -968,10 +968,10 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 7
 
-        If Context.Cache("AddBookSorting") IsNot Nothing Then
+        If Session("AddBookSorting") IsNot Nothing Then
 
-            If CBool(Context.Cache("AddBookSorting")) Then
-                grdAddBookSearchResults.PageIndex = CInt(Context.Cache("AddBookPage"))
+            If CBool(Session("AddBookSorting")) Then
+                grdAddBookSearchResults.PageIndex = CInt(Session("AddBookPage"))
             End If
 
         End If
@@ -986,21 +986,21 @@ Partial Public Class _Default
 
         'Address Book Population On Event Flow: 6
 
-        Context.Cache("AddressSearch") = "AddressBook"
+        Session("AddressSearch") = "AddressBook"
 
-        If Context.Cache("AddBookSorting") IsNot Nothing Then
+        If Session("AddBookSorting") IsNot Nothing Then
 
-            If Not Context.Cache("AddBookSorting") Then
+            If Not Session("AddBookSorting") Then
 
-                If Context.Cache("AddBookNewSearch") IsNot Nothing Then
+                If Session("AddBookNewSearch") IsNot Nothing Then
 
-                    If CBool(Context.Cache("AddBookNewSearch")) Then
+                    If CBool(Session("AddBookNewSearch")) Then
                         e.Arguments.StartRowIndex = 0
                     End If
 
                 End If
 
-                Context.Cache("AddBookRowIndex") = e.Arguments.StartRowIndex
+                Session("AddBookRowIndex") = e.Arguments.StartRowIndex
 
             End If
 
@@ -1015,8 +1015,8 @@ Partial Public Class _Default
     Private Sub grdAddBookSearchResults_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdAddBookSearchResults.PageIndexChanging
 
         ' Marks the bind as a page change and keeps the page index for a later sort.
-        Context.Cache("AddBookSorting") = False
-        Context.Cache("AddBookPage") = e.NewPageIndex
+        Session("AddBookSorting") = False
+        Session("AddBookPage") = e.NewPageIndex
 
     End Sub
 
@@ -1047,7 +1047,7 @@ Partial Public Class _Default
         log.Debug("RTS Page - grdAddBookSearchResults.Sorting")
 
         ' Read by odsAddBook_Selected to restore the stored page after sorting.
-        Context.Cache("AddBookSorting") = True
+        Session("AddBookSorting") = True
 
     End Sub
 

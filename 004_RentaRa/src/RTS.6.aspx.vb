@@ -33,10 +33,10 @@ Partial Public Class _Default
 				log.Debug("Setting Address Book search results grid datasource")
 				grdAddBookSearchResults.DataSourceID = "odsAddBook"
 			End If
-               ' Context.Cache is shared by every request in the application, not kept per user.
+               ' Session is kept per user, so other users do not see the flag.
                ' The flag is set only while this search binds the grid, and Finally sets it back
                ' to False.
-               Context.Cache("AddBookNewSearch") = True
+               Session("AddBookNewSearch") = True
 			log.Debug("Executing Address Book search")
 			grdAddBookSearchResults.DataBind()
 
@@ -65,8 +65,8 @@ Partial Public Class _Default
 			DisplaySearchMessage(lblAddBookSearchMsg, SearchResults.Other, "An ERROR occurred while searching for records")
                ScriptManager.RegisterStartupScript(Me, [GetType](), "addBookResults", "HideCtrl('divAddBookSearchResults');", True)
            Finally
-               If Context.Cache("AddBookNewSearch") IsNot Nothing Then
-                   Context.Cache("AddBookNewSearch") = False
+               If Session("AddBookNewSearch") IsNot Nothing Then
+                   Session("AddBookNewSearch") = False
                End If
 
            End Try

@@ -198,12 +198,11 @@ Partial Public Class CData
 
             ' Get sort and startRowIndex values from context variables, if applicable
             With HttpContext.Current
-                ' HttpContext.Cache is shared by every request in the application, so these keys
-                ' depend only on the account level. When the sorting flag is set, the cached row
-                ' index replaces the startRowIndex passed in.
-                If .Cache("Acct" + acctLevel.ToString() + "Sorting") IsNot Nothing Then
-                    If CBool(.Cache("Acct" + acctLevel.ToString() + "Sorting")) = True Then
-                        startRowIndex = CInt(.Cache("Acct" + acctLevel.ToString() + "RowIndex"))
+                ' The paging state is kept per user in the session, by account level. When the
+                ' sorting flag is set, the stored row index replaces the startRowIndex passed in.
+                If .Session("Acct" + acctLevel.ToString() + "Sorting") IsNot Nothing Then
+                    If CBool(.Session("Acct" + acctLevel.ToString() + "Sorting")) = True Then
+                        startRowIndex = CInt(.Session("Acct" + acctLevel.ToString() + "RowIndex"))
                     End If
                 End If
             End With

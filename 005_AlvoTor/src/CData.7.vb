@@ -142,27 +142,25 @@ Partial Public Class CData
             ' HttpContext.Current is Nothing outside a web request, so this method only works
             ' while a request is being handled.
             Dim current As HttpContext = HttpContext.Current
-            Dim value = current.Cache("AddressSearch")
+            Dim value = current.Session("AddressSearch")
 
-            ' Any other cache value keeps the caller's startRowIndex, and so does a missing entry.
+            ' Any other session value keeps the caller's startRowIndex, and so does a missing entry.
             If value = "Address" Then
-                If current.Cache("AddressSorting") IsNot Nothing Then
-                    Dim Sort As Boolean = CType(current.Cache("AddressSorting"), Boolean)
+                If current.Session("AddressSorting") IsNot Nothing Then
+                    Dim Sort As Boolean = CType(current.Session("AddressSorting"), Boolean)
                     If Sort = True Then
-                        ' While the cached sorting flag is True, the cached row index replaces the
-                        ' caller's startRowIndex. A missing AddressRowIndex entry converts to 0.
-                        ' The Cache is application-wide, so these entries are shared by every
-                        ' request rather than held per user.
-                        startRowIndex = CType(current.Cache("AddressRowIndex"), Integer)
+                        ' While the user's sorting flag is True, the stored row index replaces
+                        ' the caller's startRowIndex. A missing AddressRowIndex entry converts to 0.
+                        startRowIndex = CType(current.Session("AddressRowIndex"), Integer)
                     End If
                 End If
             ElseIf value = "AddressBook" Then
-                If current.Cache("AddBookSorting") IsNot Nothing Then
-                    Dim Sort As Boolean = CType(current.Cache("AddBookSorting"), Boolean)
+                If current.Session("AddBookSorting") IsNot Nothing Then
+                    Dim Sort As Boolean = CType(current.Session("AddBookSorting"), Boolean)
                     If Sort = True Then
                         ' This is the same override using the AddBookSorting and AddBookRowIndex
                         ' entries. A missing row index here also becomes 0.
-                        startRowIndex = CType(current.Cache("AddBookRowIndex"), Integer)
+                        startRowIndex = CType(current.Session("AddBookRowIndex"), Integer)
                     End If
                 End If
             End If

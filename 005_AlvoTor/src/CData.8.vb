@@ -197,17 +197,16 @@ Partial Public Class CData
         Dim ds As DataSet = Nothing
         Try
             ' HttpContext.Current is Nothing outside a web request. This method must run inside
-            ' one, or the Cache access throws and the error is logged and rethrown.
+            ' one, or the Session access throws and the error is logged and rethrown.
             Dim context As System.Web.HttpContext = System.Web.HttpContext.Current
 
-            ' HttpContext.Cache is shared by every user of the application, not kept per session.
-            ' When "InquirySorting" is True, the caller's startRowIndex is replaced by the cached
-            ' "InquiryRowIndex", so a re-sort returns the page stored there, not the one
+            ' The paging state is kept per user in the session. When "InquirySorting" is True, the
+            ' caller's startRowIndex is replaced by the stored "InquiryRowIndex", so a re-sort returns the page stored there, not the one
             ' requested. If "InquiryRowIndex" is missing, CInt gives 0 and paging starts at the
             ' first row.
-            If Not context.Cache("InquirySorting") Is Nothing Then
-                If CBool(context.Cache("InquirySorting")) Then
-                    startRowIndex = CInt(context.Cache("InquiryRowIndex"))
+            If Not context.Session("InquirySorting") Is Nothing Then
+                If CBool(context.Session("InquirySorting")) Then
+                    startRowIndex = CInt(context.Session("InquiryRowIndex"))
                 End If
             End If
 
@@ -279,9 +278,9 @@ Partial Public Class CData
         Try
             Dim context As System.Web.HttpContext = System.Web.HttpContext.Current
 
-            If Not context.Cache("InquirySorting") Is Nothing Then
-                If CBool(context.Cache("InquirySorting")) Then
-                    startRowIndex = CInt(context.Cache("InquiryRowIndex"))
+            If Not context.Session("InquirySorting") Is Nothing Then
+                If CBool(context.Session("InquirySorting")) Then
+                    startRowIndex = CInt(context.Session("InquiryRowIndex"))
                 End If
             End If
 

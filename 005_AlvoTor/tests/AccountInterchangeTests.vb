@@ -10,11 +10,12 @@ Public Class AccountInterchangeTests
 
     Public Sub New(ByVal db As DatabasesFixture)
         MyBase.New(db)
-        ' the search keeps its count in the web cache; with an HttpContext, Mono reads configuration
-        ' (as DataSet.ReadXml does) through the application path of a site at the test folder
+        ' the search reads its paging state from the session and keeps its count in the web cache; with
+        ' an HttpContext, Mono reads configuration (as DataSet.ReadXml does) through the application path
+        ' of a site at the test folder
         AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory)
         AppDomain.CurrentDomain.SetData(".appVPath", "/")
-        Web.HttpContext.Current = New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
+        DatabaseTest.UseShipperSession()
     End Sub
 
     <Fact>

@@ -14,7 +14,7 @@ Public MustInherit Class DatabaseTest
     End Sub
 
     ''' <summary>A request with the session Login sets, for the code that reads the shipper from it.</summary>
-    Protected Shared Sub UseShipperSession()
+    Friend Shared Sub UseShipperSession()
         Dim context As New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
         Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, New Web.SessionState.HttpSessionStateContainer("s1",
             New Web.SessionState.SessionStateItemCollection(), New Web.HttpStaticObjectsCollection(), 20, True, Web.HttpCookieMode.UseCookies, Web.SessionState.SessionStateMode.InProc, False))
@@ -227,8 +227,8 @@ Public Class SearchDatabaseTests
 
     Public Sub New(ByVal db As SqlServerFixture)
         MyBase.New(db)
-        ' the searches read their paging state from the web cache
-        Web.HttpContext.Current = New Web.HttpContext(New Web.HttpRequest("", "http://127.0.0.1/Default.aspx", ""), New Web.HttpResponse(TextWriter.Null))
+        ' the searches read their paging state from the session
+        UseShipperSession()
     End Sub
 
     <Fact>
