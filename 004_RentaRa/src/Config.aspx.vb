@@ -975,9 +975,8 @@ Partial Public Class Config
 
                 Do While readerShippers.Read
                     ' The text is "Company | ZIP State", with the ZIP cut to its first five
-                    ' characters, so "12345-6789" becomes "12345". A ZIP shorter than five
-                    ' characters throws here and lands in the catch below.
-                    ddlItem = New ListItem(String.Format("{0} | {1} {2}", readerShippers("Company_Name_VC"), readerShippers("Zip_VC").ToString().Trim.Substring(0, 5), readerShippers("State_VC").ToString().Trim))
+                    ' characters, so "12345-6789" becomes "12345". A shorter ZIP is shown whole.
+                    ddlItem = New ListItem(String.Format("{0} | {1} {2}", readerShippers("Company_Name_VC"), Microsoft.VisualBasic.Left(readerShippers("Zip_VC").ToString().Trim, 5), readerShippers("State_VC").ToString().Trim))
                     ddlItem.Value = CStr(readerShippers("Company_ID"))
                     ddlShippers.Items.Add(ddlItem)
                 Loop
