@@ -814,6 +814,7 @@ Public Class CAddressValidation
                     _correctionCodes = .Corrections
 
                     LoadCorrectionCodeMessage()
+                    _resultCode = String.Empty
                     LoadResultCodeMessage()
 
                     Return True
