@@ -285,7 +285,7 @@ Partial Public Class CCarrier
 
       Return False
     Catch ex As Exception
-
+      log.Error("CCarrier.IsAvailableForSaturdayDeliveryWithFee", ex)
     End Try
   End Function
 
@@ -299,7 +299,7 @@ Partial Public Class CCarrier
         Return Me._wtLbs
       End If
     Catch ex As Exception
-
+      log.Error("CCarrier.GetTotalWeightInPounds", ex)
     End Try
   End Function
 
