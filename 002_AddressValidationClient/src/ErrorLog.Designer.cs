@@ -16,10 +16,12 @@ namespace AddressValidationClient
             if (System.IO.Directory.Exists("C:\\PRIVARIA Intl\\ErrorLog\\G2\\"))
             { //Validación
                 string strLine = "-----------------------------------------------" + "\r\n" + "Date: " + Conversions.ToString(DateAndTime.Now) + "\r\n" + "Function: " + strFunction + "\r\n" + "Module: " + strModule + "\r\n" + "Message: " + strMessage + "\r\n" + "Trace: " + strStackTrace + "\r\n";
-                var objStreamWriter = File.AppendText("C:\\PRIVARIA Intl\\ErrorLog\\G2\\AddressClientLog.txt");
-                objStreamWriter.Write(strLine);
-                objStreamWriter.Flush();
-                objStreamWriter.Close();
+                using (var objStreamWriter = File.AppendText("C:\\PRIVARIA Intl\\ErrorLog\\G2\\AddressClientLog.txt"))
+                {
+                    objStreamWriter.Write(strLine);
+                    objStreamWriter.Flush();
+                    objStreamWriter.Close();
+                }
             }
         }
     }
