@@ -29,9 +29,10 @@ Partial Public Class CG2Transaction
     Public Sub RollBackTransaction()
         Try
             _transaction.Rollback()
-            DisposeTransaction()
         Catch ex As Exception
             Throw
+        Finally
+            DisposeTransaction()
         End Try
     End Sub
 
