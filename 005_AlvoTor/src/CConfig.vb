@@ -2152,6 +2152,7 @@ Public Class CConfig
         Catch ex As Exception
             log.Error("CConfig.CreateConfigFile", ex)
         Finally
+            If xmlTxtWriter IsNot Nothing Then xmlTxtWriter.Close()
             xmlTxtWriter = Nothing
         End Try
     End Sub
