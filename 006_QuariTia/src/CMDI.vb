@@ -1989,9 +1989,9 @@ Public Class CMDI
             Else
                 If Not fv Is Nothing Then
                     _log.Debug("Loading fixed values")
+                    'Add a new row to XML: one record holds all the fixed values
+                    newRow = finalResultsTable.NewRow
                     For Each fvRow In fv.Rows
-                        'Add a new row to XML
-                        newRow = finalResultsTable.NewRow
 
                         If _action = SQLType.SQLSelect Then
                             If areThereTranslations Then
@@ -2010,10 +2010,10 @@ Public Class CMDI
                                 newRow.Item(fvRow("FM_To_Field_VC").ToString()) = fvRow.Item("FV_Value_VC").ToString.Trim
                             End If
                         End If
-
-                        'Add the new row to XML dataTable
-                        finalResultsTable.Rows.Add(newRow)
                     Next
+
+                    'Add the new row to XML dataTable
+                    If fv.Rows.Count > 0 Then finalResultsTable.Rows.Add(newRow)
                 End If
             End If
 
