@@ -67,7 +67,6 @@ Partial Public Class CProfile
                         ds = _localData.GetDataSet("SELECT DISTINCT(FM_From_Table_VC) FROM [DI_Fields_Mapped_T] WITH(" + readType + ") WHERE [FM_To_Table_VC] <> '' AND [AA_ID] = " + Assigned_Action_ID.ToString)
                         fromClause &= (beginChar & ds.Tables(0).Rows(0).Item("FM_From_Table_VC") & endChar)
                     Case CProfile.SQLType.IMPORT
-                        ' Bug 1743
                         ds = _localData.GetDataSet("SELECT DISTINCT(FM_To_Table_VC) FROM [DI_Fields_Mapped_T] WITH(" + readType + ") WHERE [FM_To_Table_VC] <> '' AND [AA_ID] = " + Assigned_Action_ID.ToString)
 
                         ' Text sources list the table twice, formatted first with the flag True

@@ -25,7 +25,7 @@ Partial Public Class CG2Transaction
         ' Reset to -1 rather than Nothing, so the cleared value is not 0. _miscPreferredCarrier
         ' and _pldCarId use the same -1, and changing one without the others would make the
         ' cleared carrier values disagree.
-        _mainCarrierID = -1          'VC-108
+        _mainCarrierID = -1
         _mainNumberOfPieces = Nothing
         _mainBaseRate = Nothing
         ' Now is read once for each assignment. The system and manifest stamps can differ by a
@@ -141,13 +141,9 @@ Partial Public Class CG2Transaction
         ' Only services 4 and 5 carry a separate Value field alongside Name, Fee and Used.
         ' Services 1 to 3 have no Value field to reset.
         _customSS4Value = Nothing
-        'AA-983 Code Modified 
-        'Reason--> Change "Customs Service 4 Name" label in Shipment Receipt
         _customSS4Fee = Nothing
         _customSS4Used = Nothing
         _customSS5Name = ""
-        'AA-983 Code Modified 
-        'Reason--> Change "Customs Service 5 Name" label in Shipment Receipt
         _customSS5Value = Nothing
         _customSS5Fee = Nothing
         _customSS5Used = Nothing
@@ -172,7 +168,7 @@ Partial Public Class CG2Transaction
         _hazardousMaterialNumber = Nothing
         _hazardousMaterialQuantity = Nothing
 
-        _stringsPackageNumber = "" 'G2-797
+        _stringsPackageNumber = ""
         _stringsTrackingNumber = ""
         _stringsMachineOperator = ""
         _stringsDestinationZone = ""
@@ -180,13 +176,13 @@ Partial Public Class CG2Transaction
         _stringsReturnServiceType = ""
         ' Reset to the text "0", not an empty string. Code that converts this field to a number
         ' gets 0 instead of a conversion failure on "".
-        _stringsOversizedType = "0"         '#10476
+        _stringsOversizedType = "0"
         ' Same as above: "0" keeps a numeric conversion of this field valid after a reset.
-        _stringsSignatureConfirmation = "0"     'GCS-211
+        _stringsSignatureConfirmation = "0"
         _stringsAirborneHold = ""
         ' This is the one string here that resets to a non-empty default. A fresh record therefore
         ' already names a package type.
-        _stringsPackageLetterType = "P-Customer Packaging"  'G2-933
+        _stringsPackageLetterType = "P-Customer Packaging"
         _stringsCallTagNumber = ""
         _stringsRTIReferenceOffset = Nothing
         _stringsRTIReferenceText = ""
@@ -214,13 +210,13 @@ Partial Public Class CG2Transaction
         _stringsSEDNum = ""
         _stringsDHLIntlPkgType = Nothing
         _stringsMPIID = Nothing
-        _stringsUserGroup = "" 'G2-5287
+        _stringsUserGroup = ""
         _stringsUPSRFAPkgID = ""
         ' String.Empty is the same value as "". The mix of both forms in this method makes no
         ' difference to the result.
-        _stringsRTSId = String.Empty        'RTS-565
-        _stringsRTSUser = String.Empty        'RTS-565
-        _stringsRTSCreateDate = String.Empty        'RTS-565
+        _stringsRTSId = String.Empty
+        _stringsRTSUser = String.Empty
+        _stringsRTSCreateDate = String.Empty
 
 
         'Flags
@@ -248,7 +244,7 @@ Partial Public Class CG2Transaction
         _flagsCancelHandling = False
         _flagsXMLTransaction = False
         _flagsPending = False
-        _flagsRentaRa = False  'Iqc-6026,'PLD-290
+        _flagsRentaRa = False
 
         'Initialize other not so shared variables.
         _shipToID = Nothing
@@ -269,7 +265,7 @@ Partial Public Class CG2Transaction
         _shipToCountry = ""
         _shipToTaxID = ""
         ' Uses -1 for the same reason as _mainCarrierID above.
-        _miscPreferredCarrier = -1             'VC-108
+        _miscPreferredCarrier = -1
         _miscCODOnlyFlag = Nothing
         _miscCODCashOnlyFlag = Nothing
         _miscGlobalEmailFlag = Nothing
