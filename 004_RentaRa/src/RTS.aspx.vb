@@ -57,7 +57,7 @@ Partial Public Class _Default
                         log.Debug("Making FedEx Home available since FedEx Ground is available")
                         fxhItem = New ListItem()
                         fxhItem.Text = "FedEx Home"
-                        fxhItem.Value = CInt(1001)
+                        fxhItem.Value = "1001"
                         ddlClasses.Items.Add(fxhItem)
                     End If
                 End If
@@ -175,7 +175,7 @@ Partial Public Class _Default
         ' that has no carrier or is not valid for its class type.
         Dim _config As New CConfig(_configFilePath)
         Dim defaultCarrierNum As Integer = -1
-        Dim availableDomesticShipping As Boolean
+        Dim notAvailableForDomestic As Boolean
         Dim cls As CCarrier
 
         Try
@@ -199,40 +199,40 @@ Partial Public Class _Default
                 If defaultCarrierNum = -1 Then
                     log.Debug("Invalid CarrierNumber -  set to RentaRa default")
 
-                    carrierNum = CInt(_config.RentaRaDefaultDomCarrier)
-                    classID = CInt(_config.RentaRaDefaultDomClass)
+                    carrierNum = _config.RentaRaDefaultDomCarrier
+                    classID = _config.RentaRaDefaultDomClass
                 Else
-                    carrierNum = CInt(defaultCarrierNum)
-                    classID = CInt(_config.DefaultDomesticClassID)
+                    carrierNum = defaultCarrierNum
+                    classID = _config.DefaultDomesticClassID
                 End If
 
                 'Test if the ship to country is available for DOMESTIC shipping
-                availableDomesticShipping = False
+                notAvailableForDomestic = False
                 log.Debug("Verifying that ShipToCountry [" & shipToCountry & "] is available for domestic shipping")
-                ' Carrier numbers other than 1 to 4 leave the flag False, so the domestic choice
-                ' above stands.
-                Select Case CInt(carrierNum)
-                    Case 1
+                ' Carrier numbers other than USPS, UPS, FedEx and DHL leave the flag False, so the
+                ' domestic choice above stands.
+                Select Case carrierNum
+                    Case CCarrier.Carrier.USPS
                         If Not CCarrier.IsAvailableForUSPSDomesticShipping(shipToCountry) Then
-                            availableDomesticShipping = True
+                            notAvailableForDomestic = True
                         End If
-                    Case 2
+                    Case CCarrier.Carrier.UPS
                         If Not CCarrier.IsAvailableForUPSDomesticShipping(shipToCountry) Then
-                            availableDomesticShipping = True
+                            notAvailableForDomestic = True
                         End If
-                    Case 3
+                    Case CCarrier.Carrier.FedEx
                         If Not CCarrier.IsAvailableForFedExDomesticShipping(shipToCountry) Then
-                            availableDomesticShipping = True
+                            notAvailableForDomestic = True
                         End If
-                    Case 4
+                    Case CCarrier.Carrier.DHL
                         If Not CCarrier.IsAvailableForDHLDomesticShipping(shipToCountry) Then
-                            availableDomesticShipping = True
+                            notAvailableForDomestic = True
                         End If
                 End Select
 
                 ' A True flag overrides the domestic choice with the RentaRa international
                 ' defaults. Only then can countryCode be filled.
-                If availableDomesticShipping Then
+                If notAvailableForDomestic Then
                     log.Debug("ShipToCountry [" & shipToCountry & "] is available for carrier domestic shipping")
 
                     carrierNum = _config.RentaRaDefaultIntlCarrier
@@ -240,9 +240,9 @@ Partial Public Class _Default
 
                     log.Debug("Loaded user configured default International carrier class")
 
-                    ' countryCode is set only for carrier 1. For every other carrier the caller's
+                    ' countryCode is set only for USPS. For every other carrier the caller's
                     ' value is left unchanged.
-                    If carrierNum = 1 Then
+                    If carrierNum = CCarrier.Carrier.USPS Then
                         'Pass the ShipToCountry text to get the 2 digit USPS code
                         log.Debug("Loading USPS Country Code")
 
@@ -269,14 +269,14 @@ Partial Public Class _Default
                 If defaultCarrierNum = -1 Then
                     log.Debug("Invalid CarrierNumber -  set to RentaRa default")
 
-                    carrierNum = CInt(_config.RentaRaDefaultIntlCarrier)
-                    classID = CInt(_config.RentaRaDefaultIntlClass)
+                    carrierNum = _config.RentaRaDefaultIntlCarrier
+                    classID = _config.RentaRaDefaultIntlClass
                 Else
-                    carrierNum = CInt(defaultCarrierNum)
-                    classID = CInt(_config.DefaultInternationalClassID)
+                    carrierNum = defaultCarrierNum
+                    classID = _config.DefaultInternationalClassID
                 End If
 
-                If carrierNum = 1 Then
+                If carrierNum = CCarrier.Carrier.USPS Then
                     'Pass the ShipToCountry text to get the 2 digit USPS code
                     log.Debug("Loading USPS Country Code")
 
@@ -296,8 +296,8 @@ Partial Public Class _Default
 
             ' Any exception falls back to the domestic defaults, even for an international
             ' shipment. countryCode keeps whatever value it had.
-            carrierNum = CInt(_config.RentaRaDefaultDomCarrier)
-            classID = CInt(_config.RentaRaDefaultDomClass)
+            carrierNum = _config.RentaRaDefaultDomCarrier
+            classID = _config.RentaRaDefaultDomClass
         Finally
             _config = Nothing
         End Try
