@@ -92,20 +92,16 @@ Partial Public Class _Default
                         ' turn carrier id into carrier number and then do a switch statement
                         hdnInqCarrierNum.Value = CCarrier.GetCarrierNumber(.Main_CarrierID)
 
-                        ' Only carrier number 1 offers a signature. Numbers 2 to 4 turn the
-                        ' signature button off.
+                        ' Only USPS offers a signature. UPS, FedEx and DHL turn the signature
+                        ' button off.
                         Select Case Convert.ToInt32(hdnInqCarrierNum.Value)
-                            Case 1
-                                ' USPS
+                            Case CCarrier.Carrier.USPS
                                 EnableInquiryGetSigButton(True)
-                            Case 2
-                                ' UPS
+                            Case CCarrier.Carrier.UPS
                                 EnableInquiryGetSigButton(False)
-                            Case 3
-                                ' FEDEX
+                            Case CCarrier.Carrier.FedEx
                                 EnableInquiryGetSigButton(False)
-                            Case 4
-                                ' DHL
+                            Case CCarrier.Carrier.DHL
                                 EnableInquiryGetSigButton(False)
                         End Select
 
@@ -253,17 +249,13 @@ Partial Public Class _Default
         ' The carrier number comes from hdnInqCarrierNum, which FindInquiryTransaction fills only
         ' when a tracking number was found.
         Select Case Convert.ToInt32(hdnInqCarrierNum.Value)
-            Case 1
-                ' USPS
+            Case CCarrier.Carrier.USPS
                 TrackingUrl = System.Configuration.ConfigurationManager.AppSettings("USPSTrackingUrl").ToString()
-            Case 2
-                ' UPS
+            Case CCarrier.Carrier.UPS
                 TrackingUrl = System.Configuration.ConfigurationManager.AppSettings("UPSTrackingUrl").ToString()
-            Case 3
-                ' FEDEX
+            Case CCarrier.Carrier.FedEx
                 TrackingUrl = System.Configuration.ConfigurationManager.AppSettings("FedExTrackingUrl").ToString()
-            Case 4
-                ' DHL
+            Case CCarrier.Carrier.DHL
                 TrackingUrl = System.Configuration.ConfigurationManager.AppSettings("DHLTrackingUrl").ToString()
         End Select
 
