@@ -72,7 +72,7 @@ Partial Public Class CCarrier
 
                 Case Carrier.UPS
                     Select Case classID
-                        Case 4
+                        Case Carrier.UPS_Standard
                             ' Class 4 goes to the Mexico table only for "MX". Every other country
                             ' is looked up in the Canada table.
                             If _shipToCountry.Trim.Substring(0, 2).ToUpper = "MX" Then
@@ -98,7 +98,7 @@ Partial Public Class CCarrier
                                     Return CStr(thisRow.Item("Standard_State_" & destCode.ToString & "_VC"))
                                 Next
                             End If
-                        Case 5
+                        Case Carrier.UPS_Express_to_Canada
                             dt = _localData.GetDataTable("SELECT Express_VC FROM UPS_Canada_Zones_T WHERE Canada_Zip_VC = '" & _
                                 _shipToZipCode.Substring(0, 3).Replace("'", "''") & "'")
 
@@ -106,7 +106,7 @@ Partial Public Class CCarrier
                                 Return CStr(thisRow.Item("Express_VC"))
                             Next
 
-                        Case 7
+                        Case Carrier.UPS_Express
                             Dim destColName As String = String.Empty
                             ' A Florida origin has its own express column in Country_Codes_T.
                             If IsFloridaOrigin(CCarrier.Carrier.UPS) Then
@@ -121,7 +121,7 @@ Partial Public Class CCarrier
                                 Return CStr(thisRow.Item(destColName))
                             Next
 
-                        Case 18
+                        Case Carrier.UPS_Worldwide_Expedited
                             Dim destColName As String = String.Empty
                             Dim thisZone As String = GetUPSIntlSourceZone(_shipFromZipCode)
                             ' The origin ZIP prefix picks the east or west column, and only the
@@ -144,14 +144,14 @@ Partial Public Class CCarrier
                             For Each thisRow As DataRow In dt.Rows
                                 Return CStr(thisRow.Item(destColName))
                             Next
-                        Case 19
+                        Case Carrier.UPS_Worldwide_Expedited_to_Canada
                             dt = _localData.GetDataTable("SELECT Expedited_VC FROM UPS_Canada_Zones_T WHERE Canada_Zip_VC = '" & _
                              _shipToZipCode.Substring(0, 3).Replace("'", "''") & "'")
                             For Each thisRow As DataRow In dt.Rows
                                 Return CStr(thisRow.Item("Expedited_VC"))
                             Next
 
-                        Case 21
+                        Case Carrier.UPS_Worldwide_Express
                             Dim destColName As String = String.Empty
                             If IsFloridaOrigin(CCarrier.Carrier.UPS) Then
                                 destColName = "UPS_Express_Saver_FL_VC"
@@ -164,13 +164,13 @@ Partial Public Class CCarrier
                             For Each thisRow As DataRow In dt.Rows
                                 Return CStr(thisRow.Item(destColName))
                             Next
-                        Case 22
+                        Case Carrier.UPS_Worldwide_Express_Plus
                             dt = _localData.GetDataTable("SELECT UPS_Express_Plus_VC FROM Country_Codes_T WHERE ISO_Code_VC = '" & _
                                 _shipToCountry.Substring(0, 2).Replace("'", "''") & "'")
                             For Each thisRow As DataRow In dt.Rows
                                 Return CStr(thisRow.Item("UPS_Express_Plus_VC"))
                             Next
-                        Case 23
+                        Case Carrier.UPS_Worldwide_Express_to_Canada
 
                             dt = _localData.GetDataTable("SELECT Express_Saver_VC FROM UPS_Canada_Zones_T WHERE Canada_Zip_VC = '" & _
                              _shipToZipCode.Substring(0, 3).Replace("'", "''") & "'")
