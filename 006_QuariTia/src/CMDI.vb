@@ -380,7 +380,7 @@ Public Class CMDI
                 Select Case row("Action_ID")
 
                     'Select Action selected - Uses a SELECT SQL Statement
-                    Case 1
+                    Case CInherits.ActionType.DBSelect
                         _action = SQLType.SQLSelect
                         _log.Info("Event Profile - " & _eventProfileName & ": Executing action '" & _actionDescription & "'.")
 
@@ -391,7 +391,7 @@ Public Class CMDI
                             Return False
                         End If
 
-                        If eventID = 6 OrElse eventID = 7 OrElse eventID = 8 Then
+                        If eventID = CInherits.DatabaseEventInterval.Date OrElse eventID = CInherits.DatabaseEventInterval.DateTime OrElse eventID = CInherits.DatabaseEventInterval.Number Then
                             'tracks if this is a Batch Import Event.. if yes, then, what option (skip record or terminate Event Profile )
                             If Not IsDBNull(row("BI_Option_IN")) Then
                                 _batchImportOption = CInt(row("BI_Option_IN"))
@@ -472,7 +472,7 @@ Public Class CMDI
 
 
                     'Insert Action - Write data to G2 Tables
-                    Case 2
+                    Case CInherits.ActionType.DBInsert
                         _action = SQLType.SQLInsert
                         _log.Info("Event Profile - " & _eventProfileName & ": Executing action '" & _actionDescription & "'.")
                         _insertError = False
@@ -587,7 +587,7 @@ Public Class CMDI
                         End If
 
                         'Update Action - Update existing G2 Tables
-                    Case 3
+                    Case CInherits.ActionType.DBUpdate
                         _action = SQLType.SQLUpdate
                         _log.Info("Event Profile - " & _eventProfileName & ": Executing action '" & _actionDescription & "'.")
 
@@ -686,7 +686,7 @@ Public Class CMDI
                         End If
 
                         'Script Action - Execute the script
-                    Case 4
+                    Case CInherits.ActionType.DBScript
                         _action = SQLType.Script
                         _log.Info("Event Profile - " & _eventProfileName & ": Executing action '" & _actionDescription & "'.")
                         If Not ExecuteAndForgetScript(assignedActionID) Then

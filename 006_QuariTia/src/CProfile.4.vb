@@ -336,9 +336,9 @@ Partial Public Class CProfile
                         Case CInherits.ActionType.DBSelect
                             If AreThereColumnsToSelect(True) Then
                                 Select Case Me.Event_ID
-                                    ' Events 6, 7 and 8 build an unkeyed select with no WHERE
-                                    ' clause; every other event is keyed.
-                                    Case 6, 7, 8
+                                    ' The batch-import events (Date, DateTime, Number) build an
+                                    ' unkeyed select with no WHERE clause; every other event is keyed.
+                                    Case DatabaseEventInterval.Date, DatabaseEventInterval.DateTime, DatabaseEventInterval.Number
                                         Me.GenerateSQLSelectStatement(False, CProfile.SQLType.IMPORT)
                                     Case Else
                                         Me.GenerateSQLSelectStatement(True, CProfile.SQLType.IMPORT)
@@ -397,7 +397,7 @@ Partial Public Class CProfile
                         Case CInherits.ActionType.DBSelect
                             If AreThereColumnsToSelect(True) Then
                                 Select Case Me.Event_ID
-                                    Case 6, 7, 8
+                                    Case DatabaseEventInterval.Date, DatabaseEventInterval.DateTime, DatabaseEventInterval.Number
                                         Me.GenerateSQLSelectStatement(False, CProfile.SQLType.IMPORT)
                                     Case Else
                                         Me.GenerateSQLSelectStatement(True, CProfile.SQLType.IMPORT)
