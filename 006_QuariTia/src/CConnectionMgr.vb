@@ -441,7 +441,7 @@ Public Class CConnectionMgr
             ' from the earlier call to be re-added.
             If CConnectionMgr.LoadODBCDSNs(DSNType.User, odbcSources) = True Then
                 For iLoop = 0 To odbcSources.GetUpperBound(0)
-                    listView.Items.Add(Trim(odbcSources(CInt(iLoop))))
+                    listView.Items.Add(Trim(odbcSources(iLoop)))
                     bAvailable = True
                 Next
             End If
@@ -450,7 +450,7 @@ Public Class CConnectionMgr
             RaiseEvent Status("Loading System Data Sources...")
             If CConnectionMgr.LoadODBCDSNs(DSNType.System, odbcSources) Then
                 For iLoop = 0 To odbcSources.GetUpperBound(0)
-                    listView.Items.Add(Trim(odbcSources(CInt(iLoop))))
+                    listView.Items.Add(Trim(odbcSources(iLoop)))
                     bAvailable = True
                 Next
             End If

@@ -251,9 +251,8 @@ Public Class CExisting
             connectionDataReader = connectionDataSet.Tables(0).CreateDataReader
 
             Do While connectionDataReader.Read
-                ' 3 is the value of ConnectionType.SQLClient in CInherits.
                 Select Case connectionDataReader("Connection_Provider_Type_IN")
-                    Case 3
+                    Case CInherits.ConnectionType.SQLClient
                         detailNode = New TreeNode(connectionDataReader("Connection_SQL_Name_VC"))
                         detailArray = New ArrayList
                         detailArray.Add(connectionDataReader("Connection_ID"))

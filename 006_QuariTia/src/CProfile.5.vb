@@ -321,7 +321,7 @@ Partial Public Class CProfile
                     Continue For
                 End If
 
-                Select Case CType(Action_ID, ActionType)
+                Select Case Action_ID
                     Case ActionType.DBSelect
                         ' These are literal tokens; no table or column name is written for a
                         ' select action. The leading space gives two spaces after WHERE.

@@ -293,7 +293,6 @@ Public Class CServerData
     Public Function GetTables() As DataTable
         Dim connection As Object = Nothing
         Dim schemaTable As DataTable = Nothing
-        Dim returnTable As DataTable = Nothing
 
         Try
             connection = EstablishConnection()
@@ -301,9 +300,8 @@ Public Class CServerData
             ' the views collection. Cells that a collection lacks are DBNull.
             schemaTable = connection.GetSchema("Tables")
             schemaTable.Merge(connection.GetSchema("Views"))
-            returnTable = schemaTable
 
-            Return returnTable
+            Return schemaTable
 
         Catch ex As Exception
             _log.Error("CServerData.GetTables", ex)
