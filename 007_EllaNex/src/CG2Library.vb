@@ -20,9 +20,9 @@ Public Class CG2Library
     'Loads the zone table for the class of service and returns the zone for the destination ZIP
     Public Function GetZone(ByVal fromZIP As String, ByVal toZIP As String, ByVal classOfService As Integer) As String
         Dim strPointTo As String = ""
-        Dim strIndex As String = ""
-        Dim strRate As String = ""
-        Dim strFromZIP As String = ""
+        Dim strZoneColumn As String = ""
+        Dim strFromPrefix As String = ""
+        Dim strToZIP As String = ""
 
         'Test the classOfService variable. This indicates which rate 
         'file will be used to calculate the freight charges.
@@ -32,64 +32,64 @@ Public Class CG2Library
             'Ground
             Case 0
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_Ground"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_Ground"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'UPS 3 Day
             Case 11
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_3_Day"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_3_Day"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'UPS 2 Day
             Case 3
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_2_Day"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_2_Day"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'UPS 2nd Day AM
             Case 14
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_2_Day_AM"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_2_Day_AM"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'UPS Next Day Saver
             Case 16
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_Next_Day_Saver"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_Next_Day_Saver"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'UPS Next Day Air
             Case 1, 20
                 strPointTo = String.Format(strPath, "\UPS\UPS")
-                strIndex = "UPS_Next_Day"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "UPS_Next_Day"
+                strFromPrefix = Left(fromZIP.Trim, 3)
 
                 'FedEx Ground
             Case 1000, 1001
                 strPointTo = String.Format(strPath, "\FedEx\FedEx")
-                strIndex = "FedEx_Ground"
+                strZoneColumn = "FedEx_Ground"
                 Select Case Left(fromZIP.Trim, 3)
                     Case "967", "968", "995", "996", "997", "998", "999"
-                        strRate = Left(fromZIP.Trim, 5)
+                        strFromPrefix = Left(fromZIP.Trim, 5)
                     Case Else
-                        strRate = Left(fromZIP.Trim, 3)
+                        strFromPrefix = Left(fromZIP.Trim, 3)
                 End Select
                 'USPS
             Case 2000 To 2999
                 strPointTo = String.Format(strPath, "\USPS\USPS")
-                strIndex = "USPS"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "USPS"
+                strFromPrefix = Left(fromZIP.Trim, 3)
                 'FedEx Express
             Case 3000 To 3005
                 strPointTo = String.Format(strPath, "\FedEx\FedEx")
-                strIndex = "FedEx_Express"
+                strZoneColumn = "FedEx_Express"
                 Select Case Left(fromZIP.Trim, 3)
                     Case "967", "968", "995", "996", "997", "998", "999"
-                        strRate = Left(fromZIP.Trim, 5)
+                        strFromPrefix = Left(fromZIP.Trim, 5)
                     Case Else
-                        strRate = Left(fromZIP.Trim, 3)
+                        strFromPrefix = Left(fromZIP.Trim, 3)
                 End Select
                 'DHL
             Case 9000 To 9010
                 strPointTo = String.Format(strPath, "\DHL\DHL")
-                strIndex = "DHL"
-                strRate = Left(fromZIP.Trim, 3)
+                strZoneColumn = "DHL"
+                strFromPrefix = Left(fromZIP.Trim, 3)
             Case Else
                 Return "NO ZONE"
         End Select
@@ -98,20 +98,20 @@ Public Class CG2Library
         'based off of the full postal code, not just the first three digits.
         Select Case Left(toZIP.Trim, 3)
             Case "967", "968", "995", "996", "997", "998", "999"
-                strFromZIP = Left(toZIP.Trim, 5)
+                strToZIP = Left(toZIP.Trim, 5)
             Case Else
-                strFromZIP = Left(toZIP.Trim, 3)
+                strToZIP = Left(toZIP.Trim, 3)
         End Select
 
         'Now, load the XML file
-        If LoadXMLData(strPointTo.Trim & strRate.Trim & ".xml") = True Then
+        If LoadXMLData(strPointTo.Trim & strFromPrefix.Trim & ".xml") = True Then
             Dim rows() As DataRow
 
             'Filter the Dataset table based on the destination zip, the object will loop through the table looking
             'for records where this value matches the destination zip and then return that record so you can move through it
-            rows = _zones.Tables(0).Select("ToZip = '" & strFromZIP.Trim.Replace("'", "''") & "'")
+            rows = _zones.Tables(0).Select("ToZip = '" & strToZIP.Trim.Replace("'", "''") & "'")
             For Each row As DataRow In rows
-                Return Convert.ToDecimal(row(strIndex))
+                Return Convert.ToDecimal(row(strZoneColumn))
             Next
         End If
         'If for some reason this doesn't work just return that we don't have a zone
