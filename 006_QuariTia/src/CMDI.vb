@@ -312,7 +312,7 @@ Public Class CMDI
 
         Dim eventProfileID As Integer = 0
         Dim eventProfileName As String = ""
-        Dim gtmTableName As String = ""
+        Dim eventName As String = ""
 
         'Variables for Action configurations
         Dim actionConfigurations As DataTable = Nothing
@@ -352,7 +352,7 @@ Public Class CMDI
 
                 'All other Events
                 Case Else
-                    If Not _profile.GetActiveProfileAssignedToEvent(eventID, eventProfileID, eventProfileName, gtmTableName, "NOLOCK") Then
+                    If Not _profile.GetActiveProfileAssignedToEvent(eventID, eventProfileID, eventProfileName, eventName, "NOLOCK") Then
                         Return False
                     Else
                         _eventProfileName = eventProfileName
