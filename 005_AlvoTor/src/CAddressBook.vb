@@ -2036,9 +2036,9 @@ Public Class CAddressBook
 
                 Case Else
 
-                    Dim ziptwo As Integer = Convert.ToInt32(zip.Trim.Substring(0, 3))
+                    Dim zip3 As Integer = Convert.ToInt32(zip.Trim.Substring(0, 3))
 
-                    Select Case ziptwo
+                    Select Case zip3
 
                         Case 0, 1, 2, 3, 4, 99, 213, 269, 343, 345, _
                              348, 353, 419, 428, 429, 517, 518, 519, 529

@@ -36,12 +36,12 @@ Public Class CBarcode
 
 
         For i = 1 To Len(lsByteString)
-            Dim POD As Byte = Asc(Mid(lsByteString, i, 1))
-            If (POD = 32) Then
+            Dim charCode As Byte = Asc(Mid(lsByteString, i, 1))
+            If (charCode = 32) Then
                 ' Spaces are written as Chr(174), the same character used for check value 0.
                 lsMatrixOut += Chr(174)
             Else
-                lsMatrixOut += Chr(POD)
+                lsMatrixOut += Chr(charCode)
             End If
         Next
         Return lStartSym & lsMatrixOut & checkdigit & Chr(164)

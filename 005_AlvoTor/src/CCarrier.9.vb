@@ -55,7 +55,7 @@ Partial Public Class CCarrier
     Private Function GetDHLIntlBaseRate(ByVal classID As Integer, ByVal countryCode As String) As Decimal
 
         Dim dt As DataTable = Nothing
-        Dim tableName As String = String.Empty
+        Dim pkgWeight As String = String.Empty
 
         Try
             If countryCode.Trim = String.Empty Or countryCode.Trim.ToUpper = "XXX" Then
@@ -66,13 +66,13 @@ Partial Public Class CCarrier
             'Get raw data
             Select Case classID
                 Case 8000
-                    tableName = "Envelope"
+                    pkgWeight = "Envelope"
                 Case Else
                     ' Every class except 8000 finds its row by total weight in whole pounds.
                     ' Anything over 150 uses the "151" row, so a 200 lb parcel is priced as 151.
-                    tableName = GetTotalWeightInPounds().ToString
+                    pkgWeight = GetTotalWeightInPounds().ToString
                     'If package weighs over 150 lbs, use base rate for 151 lbs.
-                    If Convert.ToInt32(tableName) > 150 Then tableName = "151"
+                    If Convert.ToInt32(pkgWeight) > 150 Then pkgWeight = "151"
             End Select
 
             Dim cmd As String = String.Empty
@@ -91,7 +91,7 @@ Partial Public Class CCarrier
             ' the brackets. The weight is matched as text, so 12 lbs looks up Pkg_Weight_VC =
             ' '12'.
             cmd = String.Format("SELECT [{0}] FROM {1} WHERE Carrier_Class_Code_IN = {2} AND Pkg_Weight_VC = '{3}'", _
-                countryCode.Replace("]", "]]"), rateTableName, classID, tableName)
+                countryCode.Replace("]", "]]"), rateTableName, classID, pkgWeight)
             dt = _localData.GetDataTable(cmd)
             ' Only the first matching row is used. No row gives zero, the same result as a blank
             ' country.
@@ -315,18 +315,18 @@ Partial Public Class CCarrier
             Dim maxWeightOzs As Decimal = 0 'ozs
             Dim check As Boolean = False
 
-            Dim useEnhancedMaxWgt As DataSet
-            useEnhancedMaxWgt = New DataSet
+            Dim countryRules As DataSet
+            countryRules = New DataSet
             Dim weightFile As String = _uspsXMLFileDir & "IntlCntyRules.xml"
-            useEnhancedMaxWgt.ReadXml(weightFile)
-            Dim weight() As DataRow = useEnhancedMaxWgt.Tables(0).Select("CountryISOCode = '" & ShipToCountry.ToUpper.Substring(0, 2) & "'")
+            countryRules.ReadXml(weightFile)
+            Dim countryRows() As DataRow = countryRules.Tables(0).Select("CountryISOCode = '" & ShipToCountry.ToUpper.Substring(0, 2) & "'")
             Dim weightfield As String = "MaxWeight" & classID.ToString
 
-            If weight.Length > 0 Then
+            If countryRows.Length > 0 Then
                 check = True
                 ' The limit is held in whole pounds; Convert.ToInt32 rounds, so "44" becomes 704
                 ' oz. A weight exactly at the limit passes.
-                maxWeightLbs = Convert.ToInt32(weight(0)(weightfield))
+                maxWeightLbs = Convert.ToInt32(countryRows(0)(weightfield))
                 maxWeightOzs = maxWeightLbs * 16
             End If
 

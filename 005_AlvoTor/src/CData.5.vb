@@ -380,7 +380,7 @@ Partial Public Class CData
     ''' item drops the whole list, not just that entry.
     ''' </summary>
     Private Function GetAddBookGlobalEmailXML(ByRef globalEmail As ArrayList) As String
-        Dim myPackage As System.Xml.XmlWriter = Nothing
+        Dim xmlWriter As System.Xml.XmlWriter = Nothing
         Dim sb As System.Text.StringBuilder = Nothing
         Dim bItemAdded As Boolean = False
 
@@ -389,8 +389,8 @@ Partial Public Class CData
                 sb = New StringBuilder
                 ' XmlWriter over a StringBuilder writes a declaration ahead of the root element;
                 ' it is cut off further down.
-                myPackage = System.Xml.XmlWriter.Create(sb)
-                With myPackage
+                xmlWriter = System.Xml.XmlWriter.Create(sb)
+                With xmlWriter
                     .WriteStartDocument()
                     .WriteStartElement("Data")
                     ' Each item is cast to String(). An item of any other type throws
@@ -410,7 +410,7 @@ Partial Public Class CData
                     ' partial XML.
                     .Close()
                 End With
-                myPackage = Nothing
+                xmlWriter = Nothing
 
                 If bItemAdded Then
                     ' Drops the declaration and keeps only the root element. Example: "<?xml
