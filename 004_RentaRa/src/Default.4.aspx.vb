@@ -338,7 +338,7 @@ Partial Public Class _Default
     Private Function ProcessAddressValidation(ByVal type As ValidationType, ByVal validateOnly As Boolean) As Boolean
 
         Dim cAV As CAddressValidation = Nothing
-        Dim bOverrideMoAddr As Boolean = False
+        Dim bDPVError As Boolean = False
         Dim bUSAddress As Boolean = True
 
         Try
@@ -430,10 +430,10 @@ Partial Public Class _Default
                         lblNewShipToInvalidState.Style("display") = "none"
                     End If
 
-                    If DisplayAVPopup(cAV, bOverrideMoAddr) Then
+                    If DisplayAVPopup(cAV, bDPVError) Then
                         'Display changes to users
                         Call CheckForRDIPrompt(cAV)
-                        ShowAddressValidationPopup(cAV, bOverrideMoAddr)
+                        ShowAddressValidationPopup(cAV, bDPVError)
                     Else
                         log.Debug("Address Validation modal popup does not need to be displayed")
 

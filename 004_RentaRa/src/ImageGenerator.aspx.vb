@@ -45,12 +45,12 @@ Public Class ImageGenerator
             barcodeWidth = 0
             barcodeHeight = 0
 
-            Dim o As New Font("Code128TT-Regular", 75, FontStyle.Regular, GraphicsUnit.Point)
+            Dim barcodeFont As New Font("Code128TT-Regular", 75, FontStyle.Regular, GraphicsUnit.Point)
 
             Dim g As Graphics = Graphics.FromImage(barcodeImage)
 
-            barcodeWidth = CInt(g.MeasureString(barcodeText, o).Width)
-            barcodeHeight = CInt(g.MeasureString(barcodeText, o).Height)
+            barcodeWidth = CInt(g.MeasureString(barcodeText, barcodeFont).Width)
+            barcodeHeight = CInt(g.MeasureString(barcodeText, barcodeFont).Height)
             barcodeImage = New Bitmap(barcodeImage, barcodeWidth, barcodeHeight)
             g = Graphics.FromImage(barcodeImage)
 
@@ -60,7 +60,7 @@ Public Class ImageGenerator
                 .TextContrast = 0
                 .TextRenderingHint = TextRenderingHint.SingleBitPerPixel
                 .CompositingQuality = CompositingQuality.HighQuality
-                .DrawString(barcodeText, o, Brushes.Black, 0, 0)
+                .DrawString(barcodeText, barcodeFont, Brushes.Black, 0, 0)
                 .Flush()
             End With
 

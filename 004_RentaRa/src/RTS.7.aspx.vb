@@ -473,7 +473,7 @@ Partial Public Class _Default
 
             ' The order of this list sets the index of each control in both client arrays.
             ' Reordering, adding or removing entries shifts every index after that point.
-            Dim MyText As Control() = New Control() {CollapsiblePanelExtender1, _
+            Dim scriptControls As Control() = New Control() {CollapsiblePanelExtender1, _
                                                      CollapsiblePanelExtender2, _
                                                      CollapsiblePanelExtender3, _
                                                      CollapsiblePanelExtender4, _
@@ -673,7 +673,7 @@ Partial Public Class _Default
 
             ' Any failure here is only logged, so the page still renders without the client
             ' arrays.
-            RenderJSArrayWithCliendIds(MyText)
+            RenderJSArrayWithCliendIds(scriptControls)
 
 
         Catch ex As Exception
