@@ -117,10 +117,7 @@ Public Class SatoriAV
 
     Public Property CompanyName() As String
         Get
-            Dim retVal As String
-            retVal = _companyName
-
-            Return retVal
+            Return _companyName
         End Get
         Set(ByVal Value As String)
             _companyName = Value
@@ -128,9 +125,7 @@ Public Class SatoriAV
     End Property
     Public Property Address1() As String
         Get
-            Dim retVal As String
-            retVal = _address1
-            Return retVal
+            Return _address1
         End Get
         Set(ByVal Value As String)
             _address1 = Value
@@ -138,9 +133,7 @@ Public Class SatoriAV
     End Property
     Public Property Address2() As String
         Get
-            Dim retVal As String
-            retVal = _address2
-            Return retVal
+            Return _address2
         End Get
         Set(ByVal Value As String)
             _address2 = Value
@@ -148,9 +141,7 @@ Public Class SatoriAV
     End Property
     Public Property Address3() As String
         Get
-            Dim retVal As String
-            retVal = _streetAddress3
-            Return retVal
+            Return _streetAddress3
         End Get
         Set(ByVal Value As String)
             _streetAddress3 = Value
@@ -158,9 +149,7 @@ Public Class SatoriAV
     End Property
     Public Property City() As String
         Get
-            Dim retVal As String
-            retVal = _city
-            Return retVal
+            Return _city
         End Get
         Set(ByVal Value As String)
             _city = Value
@@ -168,9 +157,7 @@ Public Class SatoriAV
     End Property
     Public Property State() As String
         Get
-            Dim retVal As String
-            retVal = _state
-            Return retVal
+            Return _state
         End Get
         Set(ByVal Value As String)
             _state = Value
@@ -178,9 +165,7 @@ Public Class SatoriAV
     End Property
     Public Property ZipCode() As String
         Get
-            Dim retVal As String
-            retVal = _zipCode
-            Return retVal
+            Return _zipCode
         End Get
         Set(ByVal Value As String)
             _zipCode = Value
@@ -188,9 +173,7 @@ Public Class SatoriAV
     End Property
     Public Property Plus4() As String
         Get
-            Dim retVal As String
-            retVal = _zipPlus4
-            Return retVal
+            Return _zipPlus4
         End Get
         Set(ByVal Value As String)
             _zipPlus4 = Value

@@ -61,10 +61,7 @@ Public Class StreetRite
 
     Public Property CompanyName() As String
         Get
-            Dim retVal As String
-            retVal = _companyName
-
-            Return retVal
+            Return _companyName
         End Get
         Set(ByVal value As String)
             _companyName = value
@@ -72,9 +69,7 @@ Public Class StreetRite
     End Property
     Public Property Address1() As String
         Get
-            Dim retVal As String
-            retVal = _streetAddress1
-            Return retVal
+            Return _streetAddress1
         End Get
         Set(ByVal value As String)
             _streetAddress1 = value
@@ -82,9 +77,7 @@ Public Class StreetRite
     End Property
     Public Property Address2() As String
         Get
-            Dim retVal As String
-            retVal = _streetAddress2
-            Return retVal
+            Return _streetAddress2
         End Get
         Set(ByVal value As String)
             _streetAddress2 = value
@@ -92,9 +85,7 @@ Public Class StreetRite
     End Property
     Public Property Address3() As String
         Get
-            Dim retVal As String
-            retVal = _streetAddress3
-            Return retVal
+            Return _streetAddress3
         End Get
         Set(ByVal value As String)
             _streetAddress3 = value
@@ -102,9 +93,7 @@ Public Class StreetRite
     End Property
     Public Property City() As String
         Get
-            Dim retVal As String
-            retVal = _cityName
-            Return retVal
+            Return _cityName
         End Get
         Set(ByVal value As String)
             _cityName = value
@@ -112,9 +101,7 @@ Public Class StreetRite
     End Property
     Public Property State() As String
         Get
-            Dim retVal As String
-            retVal = _stateName
-            Return retVal
+            Return _stateName
         End Get
         Set(ByVal value As String)
             _stateName = value
@@ -122,9 +109,7 @@ Public Class StreetRite
     End Property
     Public Property ZipCode() As String
         Get
-            Dim retVal As String
-            retVal = _zipCode
-            Return retVal
+            Return _zipCode
         End Get
         Set(ByVal value As String)
             _zipCode = value
@@ -132,9 +117,7 @@ Public Class StreetRite
     End Property
     Public Property Plus4() As String
         Get
-            Dim retVal As String
-            retVal = _zipPlus4
-            Return retVal
+            Return _zipPlus4
         End Get
         Set(ByVal value As String)
             _zipPlus4 = value
