@@ -135,10 +135,10 @@ Public MustInherit Class EdbiScratch
     Private Shared Function symlink(ByVal target As String, ByVal linkPath As String) As Integer
     End Function
 
-    Protected Sub Put(ByVal windowsPath As String, ByVal text As String, Optional ByVal copyFrom As String = Nothing)
+    Protected Sub Put(ByVal windowsPath As String, ByVal text As String)
         MakeDir(windowsPath.Substring(0, windowsPath.LastIndexOf("\"c) + 1))
         Dim real As String = Path.Combine(Dir, windowsPath.Replace("\", "/"))
-        If copyFrom Is Nothing Then File.WriteAllText(real, text) Else File.Copy(copyFrom, real)
+        File.WriteAllText(real, text)
         symlink(real, Path.Combine(Dir, windowsPath))
     End Sub
 
