@@ -177,9 +177,9 @@ Public Class StreetRite
                     _stateName = If(_useMixedcase, .GetField("STATE"), UCase(.GetField("STATE")))
                     ' ZipCode becomes ZIP, joined by a hyphen to PLUS4 when there is one, and
                     ' Plus4 becomes PLUS4.
-                    _zipCode = UCase(.GetField("ZIP"))
-                    If .GetField("PLUS4") <> "" Then _zipCode = _zipCode & "-" & UCase(.GetField("PLUS4"))
                     _zipPlus4 = UCase(.GetField("PLUS4"))
+                    _zipCode = UCase(.GetField("ZIP"))
+                    If _zipPlus4 <> "" Then _zipCode = _zipCode & "-" & _zipPlus4
                     _correctionCodes = Trim(.GetField("Corrections"))
                     _errorCode = .GetField("ERRORCODE")
                 Else
