@@ -477,7 +477,7 @@ Partial Public Class _Default
                         If cAV.AVCorrectionCodeMessages IsNot Nothing Then
                             If cAV.AVCorrectionCodeMessages.Length > 0 Then Call ShowAddressValidationPopup(cAV, False)
                         Else
-                            If .Message.Trim <> String.Empty Then System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "warn", "avErrorMsg = 'An ERROR occurred while processing Address Validation: " & CStr(.Message.Trim).Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace("/", "\/") & "';", True)
+                            If .Message.Trim <> String.Empty Then System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "warn", "avErrorMsg = 'An ERROR occurred while processing Address Validation: " & HttpUtility.JavaScriptStringEncode(.Message.Trim) & "';", True)
 
                             ' The validation produced no usable result, so the address is saved or
                             ' submitted as entered.
