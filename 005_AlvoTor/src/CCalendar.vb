@@ -1554,7 +1554,8 @@ Public Class CCalendar
             If Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) = Microsoft.VisualBasic.Month(_shipDate) Then
                 Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & " ORDER BY Month, Day")
             Else
-                Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE (Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & ") OR Month = " & Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) & " ORDER BY Month" & If(Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) < Microsoft.VisualBasic.Month(_shipDate), " DESC", "") & ", Day")
+                ' A December window runs into January, so December's rows come first there.
+                Return _localData.GetDataSet("SELECT * FROM Best_Way_NonDelivery_Days_T WHERE (Month = " & Microsoft.VisualBasic.Month(_shipDate) & " AND Day > " & Microsoft.VisualBasic.Day(_shipDate) & ") OR Month = " & Microsoft.VisualBasic.Month(_shipDate.AddDays(20 - Microsoft.VisualBasic.Weekday(_shipDate, FirstDayOfWeek.Monday))) & " ORDER BY Month" & If(Microsoft.VisualBasic.Month(_shipDate) = 12, " DESC", "") & ", Day")
             End If
 
         Catch ex As Exception
