@@ -201,9 +201,9 @@ Partial Public Class CData
             Dim context As System.Web.HttpContext = System.Web.HttpContext.Current
 
             ' The paging state is kept per user in the session. When "InquirySorting" is True, the
-            ' caller's startRowIndex is replaced by the stored "InquiryRowIndex", so a re-sort returns the page stored there, not the one
-            ' requested. If "InquiryRowIndex" is missing, CInt gives 0 and paging starts at the
-            ' first row.
+            ' caller's startRowIndex is replaced by the stored "InquiryRowIndex", so a re-sort
+            ' returns the page stored there, not the one requested. If "InquiryRowIndex" is
+            ' missing, CInt gives 0 and paging starts at the first row.
             If Not context.Session("InquirySorting") Is Nothing Then
                 If CBool(context.Session("InquirySorting")) Then
                     startRowIndex = CInt(context.Session("InquiryRowIndex"))
