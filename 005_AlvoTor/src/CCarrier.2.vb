@@ -282,7 +282,7 @@ Partial Public Class CCarrier
 		Try
 			ds = New DataSet()
 
-			ds.ReadXml("C:\Documents and Settings\velratro\Desktop\RentaRa\IntraBMCZips.xml")
+			ds.ReadXml(_uspsXMLFileDir & "IntraBMCZips.xml")
 
 			' The prefix goes through Convert.ToInt32, so leading zeros are dropped ("021" is
 			' looked up as "21"). The ZipCode values in the file must be stored the same way. A

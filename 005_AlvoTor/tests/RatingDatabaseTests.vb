@@ -66,6 +66,20 @@ Public Class RatingDatabaseTests
         Assert.Equal("Overweight, Max = 150 lbs.", car.Message)
     End Sub
 
+    <Fact>
+    Public Sub IntraBmcZipsAreReadFromTheRatesFolder()
+        Dim dir = Path.Combine(Path.GetTempPath(), "bmc" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(dir & "IntraBMCZips.xml", "<BMCZips><Zip><ZipCode>627</ZipCode><BMC>5</BMC></Zip><Zip><ZipCode>628</ZipCode><BMC>5</BMC></Zip><Zip><ZipCode>432</ZipCode><BMC>9</BMC></Zip></BMCZips>")
+        Try
+            Dim car As New CCarrier(Db.IniFile, BestWayFile, dir, False, "62801")
+            Assert.True(car.IsIntraBMC("627", "628"))
+            Assert.False(car.IsIntraBMC("432", "628"))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     Private Function Calendar(ByVal country As String) As CCalendar
         Dim cal As New CCalendar(Db.IniFile, BestWayFile, RatesDir)
         cal.ShipDate = #3/6/2026#
