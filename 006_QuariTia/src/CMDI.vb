@@ -774,6 +774,7 @@ Public Class CMDI
                                     query = query.Replace("@Key", "'" & EscapeSingleQuote(searchValue.Trim) & "'")
                                 End If
                             Case Else
+                                query = query.Replace("@FindWhat", syntax.FormatTableName(record("PK_Table_Name_VC"), enclosingStart, enclosingEnd) & "." & enclosingStart & record("PK_Column_Name_VC") & enclosingEnd)
                                 query = query.Replace("@Key", FormatNonStringKey(searchValue.Trim))
                         End Select
                         query = query.Replace("@Matches", " = ")
@@ -851,6 +852,7 @@ Public Class CMDI
                                     query = query.Replace("@Key", "'" & EscapeSingleQuote(searchValue.Trim) & "'")
                                 End If
                             Case Else
+                                query = query.Replace("@FindWhat", syntax.FormatTableName(tableName, enclosingStart, enclosingEnd) & "." & enclosingStart & columnName & enclosingEnd)
                                 query = query.Replace("@Key", FormatNonStringKey(searchValue.Trim))
                         End Select
                         query = query.Replace("@Matches", " = ")
@@ -905,13 +907,13 @@ Public Class CMDI
             colValueArray = newSqlQuery.Split(",")
             For Each columnValue As String In colValueArray
                 If columnValue.IndexOf(".") > 0 Then
-                    tableName = columnValue.Trim.Substring(0, columnValue.LastIndexOf("."))
+                    tableName = columnValue.Trim.Substring(0, columnValue.Trim.LastIndexOf("."))
                     tableName = tableName.Replace(begChar, "")
                     tableName = tableName.Replace(endChar, "")
                     If text Then
                         tableName = tableName & pkTable.Substring(pkTable.LastIndexOf("."))
                     End If
-                    colName = columnValue.Trim.Substring(columnValue.LastIndexOf(".") + 1)
+                    colName = columnValue.Trim.Substring(columnValue.Trim.LastIndexOf(".") + 1)
                     colName = colName.Replace(begChar, "")
                     colName = colName.Replace(endChar, "")
                     HoldSQLSelectColumns(tableName, colName)
@@ -1928,7 +1930,7 @@ Public Class CMDI
                                     Try
                                         If areThereTranslations Then
                                             'Run column translation on value
-                                            newRow.Item(mRow("FM_To_Field_VC").ToString()) = ProcessColumnTranslations(columnTranslations, defaultValues, mRow("FM_To_Field_VC"), ExecuteColumnScript(columnsMapped, mRow("FM_To_Field_VC"), row(z)).ToString.Trim).Trim
+                                            newRow.Item(mRow("FM_To_Field_VC").ToString()) = ProcessColumnTranslations(columnTranslations, defaultValues, mRow("FM_To_Field_VC"), ExecuteColumnScript(columnsMapped, mRow("FM_From_Field_VC"), row(z)).ToString.Trim).Trim
                                         Else
                                             'Run column script on value and add to XML
                                             newRow.Item(mRow("FM_To_Field_VC").ToString()) = ExecuteColumnScript(columnsMapped, _colArrayList(z)(1), row(z)).ToString().Trim
@@ -2073,10 +2075,11 @@ Public Class CMDI
                 'Add column value to Insert SQL query
                 'this portion of the insertSQL is always in the form of VALUES("value1", "value2", .........)
                 Select Case toRow("FM_To_Type_VC").ToString.ToUpper
-                    Case "STRING", "VARCHAR"
+                    Case "STRING", "VARCHAR", "DATETIME"
                         valueQuery.Append("'" & EscapeSingleQuote(dataRow(toRow("FM_To_Field_VC").ToString).ToString) & "', ")
                     Case Else
-                        valueQuery.Append(dataRow(toRow("FM_To_Field_VC").ToString) & ", ")
+                        'An empty value has no unquoted literal, so it goes in as NULL
+                        valueQuery.Append(If(dataRow(toRow("FM_To_Field_VC").ToString).ToString = "", "NULL", dataRow(toRow("FM_To_Field_VC").ToString).ToString) & ", ")
                 End Select
             Next
 
@@ -2154,10 +2157,11 @@ Public Class CMDI
                     Case True
                         'Create the update set clause
                         Select Case toRow("FM_To_Type_VC").ToString.ToUpper
-                            Case "STRING", "VARCHAR"
+                            Case "STRING", "VARCHAR", "DATETIME"
                                 colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = '" & EscapeSingleQuote(resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString) & "', ")
                             Case Else
-                                colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = " & resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()) & ", ")
+                                'An empty value has no unquoted literal, so it is set to NULL
+                                colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = " & If(resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString = "", "NULL", resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString) & ", ")
                         End Select
                     Case Else
                         'Ignore the Unique Key column. make a note of the name
