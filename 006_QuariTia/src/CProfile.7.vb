@@ -317,9 +317,9 @@ Partial Public Class CProfile
                         ' execute the selection and return a data table
                         sourceTable = _localData.GetDataTable(selectQueryString)
                     End If
-                    ' For insert and update, an empty source result ends the test with False. The
-                    ' DBSelect branch goes on even when the source returned no rows.
-                    If sourceTable.Rows.Count <= 0 Then
+                    ' For insert and update, an empty or missing source result ends the test with
+                    ' False. The DBSelect branch goes on even when the source returned no rows.
+                    If sourceTable Is Nothing OrElse sourceTable.Rows.Count <= 0 Then
                         Return False
                     End If
 
@@ -787,24 +787,24 @@ Partial Public Class CProfile
                         ' find the fixed value output table column based on the 
                         '   fixed value FM_ID
                         fieldMappedRows = _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " _
-                            & fixedValueRow("FM_ID"))
+                            & fixedValueRow("FM_ID") & " AND AA_ID = " & Assigned_Action_ID)
                         For Each fixedValueFieldMappedRow In fieldMappedRows
                             If row.RowState <> DataRowState.Deleted Then
                                 ' if there are column translations, do the fixed value translation
                                 If hasColumnTranslation Then
 
-                                    ' The translated value is written back into the cached
-                                    ' DI_Fixed_Value_T row itself, not only into the output row.
-                                    ' Every later output row in this loop, and every later call,
-                                    ' therefore starts from the value as already translated.
-                                    fixedValueRow("FV_Value_VC") = ProcessColumnTranslations _
+                                    ' The translated value goes into the output row only, so the
+                                    ' cached DI_Fixed_Value_T row keeps the value as stored.
+                                    xmlOutputTableRow(CleanG2ColumnName(fixedValueFieldMappedRow _
+                                        ("FM_From_Field_VC").ToString)) = ProcessColumnTranslations _
                                         (CStr(fixedValueFieldMappedRow("FM_From_Field_VC")), _
                                         CStr(fixedValueRow("FV_Value_VC")))
+                                Else
+                                    ' load the fixed value output table column
+                                    xmlOutputTableRow(CleanG2ColumnName(fixedValueFieldMappedRow _
+                                        ("FM_From_Field_VC").ToString)) _
+                                        = fixedValueRow("FV_Value_VC").ToString
                                 End If
-                                ' load the fixed value output table column
-                                xmlOutputTableRow(CleanG2ColumnName(fixedValueFieldMappedRow _
-                                    ("FM_From_Field_VC").ToString)) _
-                                    = fixedValueRow("FV_Value_VC").ToString
                                 Exit For
                             End If
                         Next

@@ -122,7 +122,7 @@ Partial Public Class CProfile
                     If Not _dataCache.DI_Fixed_Value_T Is Nothing Then
                         'copy fixed values to a result row
                         For Each fixedRow As DataRow In _dataCache.DI_Fixed_Value_T.Rows
-                            For Each dr As DataRow In _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " & fixedRow("FM_ID"))
+                            For Each dr As DataRow In _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " & fixedRow("FM_ID") & " AND AA_ID = " & Assigned_Action_ID)
                                 If Action_ID = ActionType.DBSelect Then
                                     If hasColumnTranslation Then
                                         row(CleanG2ColumnName(dr("FM_From_Field_VC").ToString)) = ProcessColumnTranslations(CType(dr("FM_From_Field_VC"), String), CType(fixedRow("FV_Value_VC"), String))
@@ -148,7 +148,7 @@ Partial Public Class CProfile
                 If Not _dataCache.DI_Fixed_Value_T Is Nothing Then
                     'copy fixed values to a result row
                     For Each fixedRow As DataRow In _dataCache.DI_Fixed_Value_T.Rows
-                        For Each dr As DataRow In _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " & fixedRow("FM_ID"))
+                        For Each dr As DataRow In _dataCache.DI_Fields_Mapped_T.Select("FM_ID = " & fixedRow("FM_ID") & " AND AA_ID = " & Assigned_Action_ID)
                             ' All fixed-value mappings share one row here. With three fixed
                             ' values, one row is added with three columns set.
                             If row Is Nothing Then

@@ -64,6 +64,38 @@ Public Class CProfileTests
         Assert.Equal(1, Db.Mcmg2("SELECT * FROM DI_Profiles_T WHERE Profile_ID = " & sourceID).Rows.Count)
     End Sub
 
+    ''' <summary>The designer's test run of one action in a profile whose other action has a fixed value.</summary>
+    <Fact>
+    Public Sub ActionTestRunsOnItsOwnMappingsAndNeedsAQuery()
+        Dim action As String = "INSERT INTO DI_Assigned_Actions_T (AA_ID, Action_ID, Connection_ID, Profile_ID) VALUES "
+        Dim mapped As String = "INSERT INTO DI_Fields_Mapped_T (FM_ID, AA_ID, FM_From_Table_VC, FM_From_Field_VC, FM_From_Type_VC, FM_To_Table_VC, FM_To_Field_VC, FM_To_Type_VC) VALUES "
+        For Each sql As String In {
+            "INSERT INTO DI_Profiles_T (Profile_ID, Profile_Name_VC, Profile_Desc_VC, Event_ID, Active_BT) VALUES (930, 'Customer Sync', 'designer test', 5, 0)",
+            action & "(930, 2, 1, 930)",
+            "INSERT INTO DI_Primary_Key_T (AA_ID, PK_Table_Name_VC, PK_Column_Name_VC, PK_Column_Type_VC) VALUES (930, 'Transaction_Main_T', 'Trans_ID', 'INT')",
+            mapped & "(930, 930, 'Transaction_Main_T', 'Zone_VC', 'String', 'customers', 'city', 'VARCHAR')",
+            action & "(931, 3, 1, 930)",
+            mapped & "(931, 931, '', 'Company', 'String', 'customers', 'cust_name', 'VARCHAR')",
+            "INSERT INTO DI_Fixed_Value_T (FM_ID, FV_Value_VC) VALUES (931, 'EAST')",
+            "INSERT INTO DI_Profiles_T (Profile_ID, Profile_Name_VC, Profile_Desc_VC, Event_ID, Active_BT) VALUES (940, 'Unmapped Export', 'designer test', 5, 0)",
+            action & "(940, 2, 1, 940)",
+            "INSERT INTO Transaction_Main_T (Trans_ID, Zone_VC) VALUES (930, '5')"}
+            Db.Mcmg2(sql)
+        Next
+        Dim p As New CProfile(IniPath)
+        Assert.True(p.LoadEventProfileObject(930))
+        p.Action_ID = CInherits.ActionType.DBInsert
+        Dim output As DataTable = Nothing
+        Assert.True(p.GetResultSetforActionScriptTest("930", output))
+        Assert.Equal({"5"}, output.Rows(0).ItemArray)
+
+        ' an insert that maps nothing has no query to run
+        Dim unmapped As New CProfile(IniPath)
+        Assert.True(unmapped.LoadEventProfileObject(940))
+        unmapped.Action_ID = CInherits.ActionType.DBInsert
+        Assert.False(unmapped.GetResultSetforActionScriptTest("930", output))
+    End Sub
+
     ''' <summary>The designer's save of a seeded profile; the profile is put back afterwards for the other tests.</summary>
     <Fact>
     Public Sub DesignerSavesChangedQueryAndTranslationsThatTheEngineThenRuns()
