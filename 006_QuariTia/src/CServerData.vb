@@ -8,7 +8,8 @@ Imports Microsoft.SqlServer.Management.Smo
 ''' <summary>
 ''' Every public query opens its own connection through EstablishConnection and closes it in
 ''' Finally. The provider is chosen on each call from Connection_Provider_Type. Only the transaction
-''' methods keep a connection open across calls.
+''' methods keep a connection open across calls, and ExecuteSQL and UpdateDBDataTable run on it
+''' while a transaction is open.
 ''' </summary>
 Public Class CServerData
     Inherits CInherits
@@ -319,7 +320,9 @@ Public Class CServerData
         Dim rows As Integer = 0
 
         Try
-            connection = EstablishConnection()
+            ' After BeginTransaction the statement runs on its connection and transaction, so
+            ' Commit and Rollback cover it.
+            If _transaction Is Nothing Then connection = EstablishConnection() Else connection = _connection
 
             Select Case Connection_Provider_Type
                 Case ConnectionType.Odbc
@@ -331,6 +334,7 @@ Public Class CServerData
             End Select
 
             command.Connection = connection
+            command.Transaction = _transaction
             command.CommandText = query
             ' For SqlClient, statements other than INSERT, UPDATE and DELETE, such as SELECT or
             ' DDL, return -1.
@@ -341,7 +345,7 @@ Public Class CServerData
             _log.Error("CServerData.ExecuteSQL", ex)
             Throw
         Finally
-            If Not connection Is Nothing Then : connection.Close() : connection.Dispose() : End If
+            If Not connection Is Nothing AndAlso Not connection Is _connection Then : connection.Close() : connection.Dispose() : End If
             If Not command Is Nothing Then : command.Dispose() : End If
         End Try
     End Function
@@ -556,8 +560,8 @@ Public Class CServerData
     ''' <summary>
     ''' Saves the rows of dataTable by their RowState, and Update accepts the changes on success.
     ''' TableName is put raw after FROM, so it must name the database table. A Nothing table does
-    ''' nothing. This only joins a transaction when the caller passes both a connection and a
-    ''' transaction; it never uses the ones kept by BeginTransaction.
+    ''' nothing. It joins the transaction the caller passes with its connection, or else the one
+    ''' kept by BeginTransaction.
     ''' </summary>
     Public Sub UpdateDBDataTable(ByRef dataTable As DataTable, Optional ByRef sqlConnection As SqlConnection = Nothing, Optional ByRef sqlTransaction As SqlTransaction = Nothing)
         Dim sqlDataAdapter As SqlDataAdapter = Nothing
@@ -588,9 +592,12 @@ Public Class CServerData
                 'and instead it's more advantageous to get all the information. 
                 'When you have the option of closing or leaving open, I always say leave open. 
                 'This gives you more control with less risk.
-                If sqlConnection Is Nothing Then
+                If sqlConnection Is Nothing AndAlso _transaction Is Nothing Then
                     connection = CType(EstablishConnection(), SqlConnection)
                     sqlDataAdapter.SelectCommand.Connection = connection
+                ElseIf sqlConnection Is Nothing Then
+                    sqlDataAdapter.SelectCommand.Connection = _connection
+                    sqlDataAdapter.SelectCommand.Transaction = _transaction
                 Else
                     sqlDataAdapter.SelectCommand.Connection = sqlConnection
                     ' When a connection with a pending transaction is passed, the command must

@@ -96,6 +96,20 @@ Public Class CProfileTests
         Assert.False(unmapped.GetResultSetforActionScriptTest("930", output))
     End Sub
 
+    <Fact>
+    Public Sub ServerDataWorkJoinsItsTransaction()
+        Dim data As New CServerData(True, IniPath)
+        Dim book As DataTable = data.GetDataTable("SELECT * FROM Address_Book_T WHERE Ship_To_ID = 0")
+        book.TableName = "Address_Book_T"
+        book.Rows.Add(book.NewRow())
+        book.Rows(0)("Ship_To_Number_VC") = "TX-2"
+        data.BeginTransaction()
+        Assert.Equal(1, data.ExecuteSQL("INSERT INTO Address_Book_T (Ship_To_Number_VC) VALUES ('TX-1')"))
+        data.UpdateDBDataTable(book)
+        data.RollBackTransaction()
+        Assert.Equal(0, Db.Mcmg2("SELECT * FROM Address_Book_T WHERE Ship_To_Number_VC LIKE 'TX-%'").Rows.Count)
+    End Sub
+
     ''' <summary>The designer's save of a seeded profile; the profile is put back afterwards for the other tests.</summary>
     <Fact>
     Public Sub DesignerSavesChangedQueryAndTranslationsThatTheEngineThenRuns()
