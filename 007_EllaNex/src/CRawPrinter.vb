@@ -114,7 +114,7 @@ Public Class CRawPrinter
     Public Function SendFileToPrinter(ByVal szPrinterName As String, ByVal szFileName As String) As Boolean
         Dim bSuccess As Boolean
         ' A missing file throws here, before the Try, and the exception reaches the caller.
-        Dim fiFile As New FileStream(szFileName, FileMode.Open)
+        Dim fiFile As New FileStream(szFileName, FileMode.Open, FileAccess.Read)
         Dim bwFile As New BinaryReader(fiFile)
         Dim bBytes((fiFile.Length - 1)) As Byte
         bSuccess = False
