@@ -2079,7 +2079,8 @@ Public Class CMDI
                         valueQuery.Append("'" & EscapeSingleQuote(dataRow(toRow("FM_To_Field_VC").ToString).ToString) & "', ")
                     Case Else
                         'An empty value has no unquoted literal, so it goes in as NULL
-                        valueQuery.Append(If(dataRow(toRow("FM_To_Field_VC").ToString).ToString = "", "NULL", dataRow(toRow("FM_To_Field_VC").ToString).ToString) & ", ")
+                        Dim fieldValue As String = dataRow(toRow("FM_To_Field_VC").ToString).ToString
+                        valueQuery.Append(If(fieldValue = "", "NULL", fieldValue) & ", ")
                 End Select
             Next
 
@@ -2161,7 +2162,8 @@ Public Class CMDI
                                 colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = '" & EscapeSingleQuote(resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString) & "', ")
                             Case Else
                                 'An empty value has no unquoted literal, so it is set to NULL
-                                colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = " & If(resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString = "", "NULL", resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString) & ", ")
+                                Dim fieldValue As String = resultsTable.Rows(0).Item(toRow("FM_To_Field_VC").ToString()).ToString
+                                colQuery.Append(Start & toRow("FM_To_Field_VC").ToString() & [End] & " = " & If(fieldValue = "", "NULL", fieldValue) & ", ")
                         End Select
                     Case Else
                         'Ignore the Unique Key column. make a note of the name
